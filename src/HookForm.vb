@@ -232,6 +232,9 @@ Partial Public Class HookForm
 
     End Sub
 
+    Private Sub StartMonitoring()
+    End Sub
+
     Public Sub RestartMonitoring()
         ' Stops the monitor before StartMonitoring so it is restarted, not started twice.
         _wMonitor.Stop()

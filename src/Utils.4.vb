@@ -44,6 +44,14 @@ Partial Public Class Utils
 
         Private _textDirection As EnumTextDirection
 
+        Public Sub New(ByVal languageCode As String, ByVal language As String, ByVal languageInNative As String, ByVal country As String, ByVal textDirection As EnumTextDirection)
+            _languageCode = languageCode
+            _language = language
+            _languageInNative = languageInNative
+            _country = country
+            _textDirection = textDirection
+        End Sub
+
         Private _WikiKeywords As StructWikipediaKeywords
         Public Sub SetWikiKeywords(ByRef v As StructWikipediaKeywords)
             ' Assigning a structure copies it, so later changes to the caller's variable do not

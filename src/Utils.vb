@@ -52,6 +52,7 @@ ByVal min As Int32, ByVal max As Int32) As Boolean
 #End Region
 
   Public Shared Function Log(ByVal sMessage As String)
+    _getLogger().Log(sMessage)
   End Function
 
   Private Shared Function _getLogger() As NSpring.Logging.Logger

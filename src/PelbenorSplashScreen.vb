@@ -1,0 +1,3 @@
+Public Class PelbenorSplashScreen
+    Inherits Form
+End Class

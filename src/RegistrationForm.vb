@@ -1,0 +1,3 @@
+Public Class RegistrationForm
+    Inherits Form
+End Class

@@ -1,0 +1,4 @@
+Public Class ToolbarInstaller
+    Public Shared Sub InstallToolbarsIfNeeded()
+    End Sub
+End Class

@@ -1,0 +1,3 @@
+Public Class dlgAbout
+    Inherits Form
+End Class
