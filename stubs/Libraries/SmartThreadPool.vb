@@ -51,6 +51,8 @@ Namespace Amib.Threading
                     Interlocked.Increment(_inUse)
                     Try
                         callback(s)
+                    Catch ex As Exception
+                        ' As in the pool it replaces, a work item's exception stays with the item.
                     Finally
                         Interlocked.Decrement(_inUse)
                     End Try
