@@ -1,0 +1,24 @@
+Public Class UtilsTests
+    <Fact>
+    Public Sub LocaleTableFindsCodesInAnyCaseAndMakesPlaceholdersOnlyWhenNotLazy()
+        Dim fr As Utils.Locale = Utils.LocaleFromLanguageCode("fr", False)
+        Assert.Equal("French", fr.Language)
+        Assert.Equal("fr", fr.LanguageCode)
+        Assert.Same(fr, Utils.LocaleFromLanguageCode("FR", False))
+        Assert.Equal(Utils.Locale.EnumTextDirection.RTL, Utils.LocaleFromLanguageCode("ar").TextDirection)
+        Assert.Null(Utils.LocaleFromLanguageCode("xx-unknown", True))
+        Dim placeholder As Utils.Locale = Utils.LocaleFromLanguageCode("xx-unknown", False)
+        Assert.Equal("xx-unknown", placeholder.Language)
+        Assert.Equal("unknown", placeholder.Country)
+    End Sub
+
+    <Fact>
+    Public Sub PelbenorLinkDecodesBackToTheLinkedTerm()
+        Dim link As String = PelbenorTextUtils.BuildPelbenorLink("Big Apple", "wikt:New York's")
+        Dim href As String = Text.RegularExpressions.Regex.Match(link, "href='pelbenor://""(.*?)""/'").Groups(1).Value
+        Assert.DoesNotContain("New", href)
+        Assert.Equal("New York&apos;s", PelbenorTextUtils.PelbenorDecodeString(href))
+        Assert.Contains(">Big Apple</a>", link)
+        Assert.Equal("plain", PelbenorTextUtils.PelbenorDecodeString("plain"))
+    End Sub
+End Class
