@@ -599,6 +599,8 @@ Public NotInheritable Class PelbenorForm
 	End Sub
 
 	Private Sub _moveCurrentTab(ByVal aDirection As Directions)
+		Dim iTab As Integer = CInt(_activeTabLabel.Tag) + If(aDirection = Directions.Left, -1, 1)
+		If _collTabLabels.ContainsKey(iTab) Then tabLabel_Click(_collTabLabels(iTab), EventArgs.Empty)
 	End Sub
 
 	Private Sub pbMoveTabLeftBtn_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles pbMoveTabLeftBtn.Click

@@ -223,6 +223,8 @@ Public Class dlgSettings
         ' Needs an item selected in cbGUILanguage. SelectedItem is read late-bound as a
         ' Utils.Locale.
         Settings.Instance.GUICulture = New System.Globalization.CultureInfo(cbGUILanguage.SelectedItem.LanguageCode.ToString)
+        My.Forms.MainForm.ApplyGUILanguage()
+        RetrievalManager.Instance.frmPelbenor.ApplyGUILanguage()
     End Sub
 
 #Region "Event handlers"

@@ -1,0 +1,76 @@
+Imports System.Net
+Imports Microsoft.Win32
+
+Public Class SettingsTests
+    Private Function SourceCodes(ByVal s As Settings) As List(Of RegisteredRetrieverClassesEnum)
+        Dim codes As New List(Of RegisteredRetrieverClassesEnum)
+        For Each attr As RetrieverClassAttribute In s.ActiveSources
+            codes.Add(attr.RegisteredClass)
+        Next
+        codes.Sort()
+        Return codes
+    End Function
+
+    <Fact>
+    Public Sub SavedSettingsComeBackInAFreshLoad()
+        FreshRegistry()
+        Dim s As Settings = Settings.Instance
+        s.TargetLocales.Clear()
+        s.TargetLocales.Add(Utils.LocaleFromLanguageCode("fr"))
+        s.TargetLocales.Add(Utils.LocaleFromLanguageCode("de"))
+        Dim sources As New Collection
+        sources.Add(RetrieverClassOf(GetType(VimeoRetriever)))
+        s.ActiveSources = sources
+        s.CaptureHotKey = Keys.ShiftKey
+        s.GUICulture = New Globalization.CultureInfo("es")
+        s.SaveSettings()
+
+        ResetSingleton(GetType(Settings))
+        Dim loaded As Settings = Settings.Instance
+        Assert.NotSame(s, loaded)
+        Assert.Equal({"fr", "de"}, loaded.TargetLocales.ConvertAll(Function(l) l.LanguageCode))
+        Assert.Same(Utils.LocaleFromLanguageCode("fr"), loaded.TargetLocales(0))
+        Assert.Equal({RegisteredRetrieverClassesEnum.Vimeo}, SourceCodes(loaded))
+        Assert.Equal(Keys.ShiftKey, loaded.CaptureHotKey)
+        Assert.Equal("es", loaded.GUICulture.Name)
+    End Sub
+
+    <Fact>
+    Public Sub ActiveSourcesComeFromStorageOrFromTheDefaults()
+        FreshRegistry()
+        Dim defaults As List(Of RegisteredRetrieverClassesEnum) = SourceCodes(Settings.Instance)
+        Assert.Contains(RegisteredRetrieverClassesEnum.Wikipedia, defaults)
+        Assert.Contains(RegisteredRetrieverClassesEnum.Youtube, defaults)
+        Assert.DoesNotContain(RegisteredRetrieverClassesEnum.Vimeo, defaults)
+
+        Utils.GetPelbenorRegistry().CreateSubKey("Settings").SetValue("ActiveSources", "2,12,")
+        ResetSingleton(GetType(Settings))
+        Assert.Equal({RegisteredRetrieverClassesEnum.Wikiquote, RegisteredRetrieverClassesEnum.Veoh}, SourceCodes(Settings.Instance))
+        Assert.Equal("Veoh Videos", CType(Settings.Instance.ActiveSources(2), RetrieverClassAttribute).DisplayName)
+    End Sub
+
+    <Fact>
+    Public Sub ProxyIsAppliedToWebRequestsAndCleared()
+        FreshRegistry()
+        Dim target As New Uri("http://en.wikipedia.org/wiki/Apple")
+        Dim systemProxy As IWebProxy = WebRequest.DefaultWebProxy
+        Dim s As Settings = Settings.Instance
+        s.UseProxy = True
+        s.ProxyAddress = "127.0.0.1"
+        s.ProxyPort = 3128
+        s.ProxyUsername = "user"
+        s.ProxyPassword = "secret"
+        s.InvalidateProxy()
+        Assert.Equal(New Uri("http://127.0.0.1:3128/"), WebRequest.DefaultWebProxy.GetProxy(target))
+        Assert.Equal("secret", WebRequest.DefaultWebProxy.Credentials.GetCredential(target, "Basic").Password)
+        Assert.Equal(3128, WebRequest.Create(target).Proxy.GetProxy(target).Port)
+
+        s.UseProxy = False
+        s.InvalidateProxy()
+        Assert.Same(systemProxy, WebRequest.DefaultWebProxy)
+    End Sub
+
+    Friend Shared Function RetrieverClassOf(ByVal t As Type) As RetrieverClassAttribute
+        Return CType(Attribute.GetCustomAttribute(t, GetType(RetrieverClassAttribute)), RetrieverClassAttribute)
+    End Function
+End Class
