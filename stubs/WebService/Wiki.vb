@@ -1,0 +1,47 @@
+' Stand-in for Wikipedia/Wiktionary/Wikiquote Special:Export (data/wiki/<project>/<lang>/<Title>.txt holds
+' the wikitext) and for the Yahoo spelling suggestion service (nearest word of those files).
+Imports <xmlns="http://www.mediawiki.org/xml/export-0.4/">
+Imports System.IO
+Imports System.Text.RegularExpressions
+
+Partial Module Program
+    Function WikiExport(project As String, lang As String, title As String) As Reply
+        title = title.Trim().Replace(" ", "_")
+        Dim f = Path.Combine(DataDir, "wiki", project, lang, title & ".txt")
+        Dim ok = title <> "" AndAlso Not title.Contains("..") AndAlso title.IndexOfAny(Path.GetInvalidFileNameChars()) < 0 AndAlso File.Exists(f)
+        Return Xml(<mediawiki version="0.4" xml:lang=<%= lang %>>
+                       <%= If(ok, <page><title><%= title.Replace("_", " ") %></title><revision><text xml:space="preserve"><%= File.ReadAllText(f) %></text></revision></page>, Nothing) %>
+                   </mediawiki>)
+    End Function
+
+    Function Spelling(q As String) As Reply
+        Dim words As New Dictionary(Of String, Integer)
+        Dim root = Path.Combine(DataDir, "wiki")
+        For Each f In If(Directory.Exists(root), Directory.GetFiles(root, "*.txt", SearchOption.AllDirectories), New String() {})
+            Dim t = Path.GetFileNameWithoutExtension(f).Replace("_", " ") & " " & Regex.Replace(File.ReadAllText(f), "\{\{[^{}]*\}\}|\[\[\w+:[^\]]*\]\]|#REDIRECT", " ")
+            For Each m As Match In Regex.Matches(t.ToLowerInvariant(), "\p{L}{3,}")
+                words(m.Value) = If(words.ContainsKey(m.Value), words(m.Value), 0) + 1
+            Next
+        Next
+        Dim changed = False, outWords As New List(Of String)
+        For Each w In q.ToLowerInvariant().Split({" "c}, StringSplitOptions.RemoveEmptyEntries)
+            Dim best = If(words.ContainsKey(w), Nothing, words.Keys.Select(Function(k) New With {k, .d = Distance(w, k)}).Where(Function(x) x.d <= 2 AndAlso x.d < w.Length).
+                OrderBy(Function(x) x.d).ThenByDescending(Function(x) words(x.k)).ThenBy(Function(x) x.k, StringComparer.Ordinal).FirstOrDefault())
+            changed = changed OrElse best IsNot Nothing
+            outWords.Add(If(best Is Nothing, w, best.k))
+        Next
+        Return Xml(If(changed, <ResultSet xmlns="urn:yahoo:srch"><Result><%= String.Join(" ", outWords) %></Result></ResultSet>, <ResultSet xmlns="urn:yahoo:srch"/>))
+    End Function
+
+    Function Distance(a As String, b As String) As Integer
+        Dim d(a.Length, b.Length) As Integer
+        For i = 0 To a.Length : d(i, 0) = i : Next
+        For j = 0 To b.Length : d(0, j) = j : Next
+        For i = 1 To a.Length
+            For j = 1 To b.Length
+                d(i, j) = Math.Min(Math.Min(d(i - 1, j) + 1, d(i, j - 1) + 1), d(i - 1, j - 1) + If(a(i - 1) = b(j - 1), 0, 1))
+            Next
+        Next
+        Return d(a.Length, b.Length)
+    End Function
+End Module
