@@ -16,9 +16,11 @@ Partial Module Program
 
     Function Spelling(q As String) As Reply
         Dim words As New Dictionary(Of String, Integer)
-        Dim root = Path.Combine(DataDir, "wiki")
-        For Each f In If(Directory.Exists(root), Directory.GetFiles(root, "*.txt", SearchOption.AllDirectories), New String() {})
-            Dim t = Path.GetFileNameWithoutExtension(f).Replace("_", " ") & " " & Regex.Replace(File.ReadAllText(f), "\{\{[^{}]*\}\}|\[\[\w+:[^\]]*\]\]|#REDIRECT", " ")
+        Dim root = Path.Combine(DataDir, "wiki"), media = Path.Combine(DataDir, "media")
+        Dim texts = If(Directory.Exists(root), Directory.GetFiles(root, "*.txt", SearchOption.AllDirectories), New String() {}).
+            Select(Function(f) Path.GetFileNameWithoutExtension(f).Replace("_", " ") & " " & Regex.Replace(File.ReadAllText(f), "\{\{[^{}]*\}\}|\[\[\w+:[^\]]*\]\]|#REDIRECT", " ")).
+            Concat(If(Directory.Exists(media), Directory.GetFiles(media, "*.txt"), New String() {}).SelectMany(Function(f) Catalogue(Path.GetFileNameWithoutExtension(f)).Select(Function(c) c(2) & " " & c(3))))
+        For Each t In texts
             For Each m As Match In Regex.Matches(t.ToLowerInvariant(), "\p{L}{3,}")
                 words(m.Value) = If(words.ContainsKey(m.Value), words(m.Value), 0) + 1
             Next
