@@ -26,7 +26,7 @@ Partial Public Class HookForm
     End Property
 #End Region
 
-    Private Sub HookForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub HookForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Try
             ' Hooks are removed before Kill, because nothing after Kill runs.
             _removeHooks()
@@ -37,7 +37,7 @@ Partial Public Class HookForm
         End Try
     End Sub
 
-    Private Sub HookForm_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub HookForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Me.Width = 0
         Me.Height = 0
     End Sub
@@ -66,6 +66,16 @@ Partial Public Class HookForm
 #End Region
 
 #Region "Sub new() and Sub init"
+
+    Public Sub New()
+        InitializeComponent()
+        _frmMain = MainForm
+        _startRetrievalDelegate = Sub(e As WindowsHookLib.MouseEventArgs, GUIMode As PelbenorGuiMode) RetrievalManager.Instance.CaptureRetrieveAndDisplay(New Rectangle(e.Location, Size.Empty), GUIMode)
+        _toggleLimitedGuiModeDelegate = AddressOf _frmMain.ToggleLimitedGuiMode
+        _clipboardCopyDelegate = AddressOf _frmMain.CopySelectedBrowserTextToClipBoard
+        _endPelbenorDelegate = AddressOf _frmMain.EndPelbenor
+        AddHandler Microsoft.Win32.SystemEvents.PowerModeChanged, AddressOf SystemEvents_PowerModeChanged
+    End Sub
 
     Public Sub ActivateHooks(ByVal bActivate As Boolean)
         If bActivate Then
@@ -233,16 +243,21 @@ Partial Public Class HookForm
     End Sub
 
     Private Sub StartMonitoring()
+        _wMonitor = New WMonitorXLib.WMonitorXClass
+        AddHandler _wMonitor.WEvent, AddressOf m_monitor_WEvent
+        _wMonitor.Start()
+        ActivateHooks(True)
     End Sub
 
     Public Sub RestartMonitoring()
         ' Stops the monitor before StartMonitoring so it is restarted, not started twice.
-        _wMonitor.Stop()
+        _wMonitor?.Stop()
         StartMonitoring()
     End Sub
 
     Public Sub StopMonitoring()
-        _wMonitor.Stop()
+        _wMonitor?.Stop()
+        ActivateHooks(False)
     End Sub
 
     Public Sub EnableMonitoring(ByVal bEnable As Boolean)

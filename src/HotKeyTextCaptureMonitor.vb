@@ -1,3 +1,4 @@
+' The hotkey text capture monitor is HookForm: one instance, made on first use.
 Public Class HotKeyTextCaptureMonitor
     Private Shared _Instance As HookForm
     Public Shared Function Instance() As HookForm

@@ -433,6 +433,7 @@ Public Class RetrievalManager
         Log("in worker_ProgressChanged")
         Select Case e.ProgressPercentage
             Case ReportProgressStage.UNSUPPORTED_CONTENT_TYPE
+                _unsupportedProgramName = e.UserState
                 _showUnsupportedProgramDialog()
 
             Case ReportProgressStage.STARTED
@@ -552,6 +553,7 @@ Public Class RetrievalManager
                 ' The form is shown again on the first real result even if it was already shown
                 ' for the progress state.
                 If Not _bFormShown Or bFirstResult Then
+                    _frmPelbenor.GUIMode = _currentGUIMode
                     _frmPelbenor.Show()
                     _frmPelbenor.Activate()
                     _bFormShown = True
