@@ -46,7 +46,7 @@ Partial Public Class HookForm
 #Region "Variables, delegates, and properties"
     Private _bHotkeyState As Boolean
     Private _bControlKeyPressedOnce As Boolean
-    Private _bMouseIdle As Boolean
+    Private _bMouseIdle As Boolean = True
     Private _bCancelMouseUp As Boolean
     Private _bEnableLimitedGuiMode As Boolean
 

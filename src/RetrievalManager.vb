@@ -759,7 +759,6 @@ Public Class RetrievalManager
 
         _term = ""
         _frmPelbenor.ClearCachedResults()
-        _frmPelbenor.tbTerm.Text = ""
         _frmPelbenor.pbCaptureProgress.Visible = True
 
         StartWorker(r)
