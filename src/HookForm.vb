@@ -157,13 +157,14 @@ Partial Public Class HookForm
     Private Sub KeyboardHook1_KeyUp(ByVal sender As Object, ByVal e As WindowsHookLib.KeyBoardEventArgs) Handles KeyboardHook1.KeyUp
         If e.KeyValue = Settings.Instance.CaptureHotKey Then
             _bHotkeyState = False
-            ' CtrlPressTimer (200 ms) is started here, on the hotkey's KeyUp, not on Control's.
+            ' CtrlPressTimer (200 ms) is started here, on the hotkey's KeyUp, and on Control's below.
             CtrlPressTimer.Start()
             _bMouseIdle = True
         End If
 
         If e.KeyValue = Keys.ControlKey Then
             _bControlKeyPressedOnce = True
+            CtrlPressTimer.Start()
         End If
     End Sub
 
@@ -229,6 +230,7 @@ Partial Public Class HookForm
     End Sub
 
     Private Sub CtrlPressTimer_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles CtrlPressTimer.Tick
+        CtrlPressTimer.Stop()
         _bControlKeyPressedOnce = False
     End Sub
 

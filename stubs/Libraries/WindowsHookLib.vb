@@ -25,6 +25,7 @@ Namespace WindowsHookLib
         Public Event MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
         Public Event MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
         Public Event MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs)
+        Private _last As Drawing.Point
         Public Sub InstallHook()
             Application.AddMessageFilter(Me)
         End Sub
@@ -33,10 +34,11 @@ Namespace WindowsHookLib
         End Sub
         Private Function PreFilterMessage(ByRef m As Message) As Boolean Implements IMessageFilter.PreFilterMessage
             If m.Msg <> &H200 AndAlso m.Msg <> &H204 AndAlso m.Msg <> &H205 Then Return False
-            ' lParam holds the client coordinates of the window the message is for.
-            Dim lp As Integer = CInt(m.LParam.ToInt64() And &HFFFFFFFFL), p As New Drawing.Point((lp << 16) >> 16, lp >> 16)
-            Dim c As Control = Control.FromHandle(m.HWnd)
-            If c IsNot Nothing Then p = c.PointToScreen(p)
+            ' The pointer's screen position: Mono also sends WM_MOUSEMOVE (with stale client
+            ' coordinates) when a window changes under a resting pointer, which is no move.
+            Dim p As Drawing.Point = Control.MousePosition
+            If m.Msg = &H200 AndAlso p = _last Then Return False
+            _last = p
             Dim e As New MouseEventArgs(If(m.Msg = &H200, MouseButtons.None, MouseButtons.Right), If(m.Msg = &H204, 1, 0), p.X, p.Y, 0)
             Select Case m.Msg
                 Case &H200 : RaiseEvent MouseMove(Me, e)
