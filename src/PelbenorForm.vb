@@ -441,8 +441,7 @@ Public NotInheritable Class PelbenorForm
 
 			' _configureFormGUI reads these values to restore the size when switching back to Full
 			' mode.
-			_lastFormSize.X = Me.Width
-			_lastFormSize.Y = Me.Height
+			If _currentGUIMode = PelbenorGuiMode.Full Then _lastFormSize = New Drawing.Point(Me.Width, Me.Height)
 
 		Catch ex As Exception
 			LogException(Me.GetType(), System.Reflection.MethodBase.GetCurrentMethod, ex, True)

@@ -783,6 +783,7 @@ Public Class RetrievalManager
     Public Sub ActivatePelbenorWindow()
         _termInputWay = TermInputWay.PelbenorOpenedFromMenu
         _term = ""
+        _frmPelbenor.GUIMode = PelbenorGuiMode.FULL
         _frmPelbenor.Show()
         _frmPelbenor.SmallWaitPicture.Visible = False
         _frmPelbenor.pbCaptureProgress.Visible = False
