@@ -738,6 +738,7 @@ Public NotInheritable Class PelbenorForm
 				Me.Width = _lastFormSize.X
 				Me.Height = _lastFormSize.Y
 				Me.Opacity = 1
+				PelbenorForm_Resize(Nothing, Nothing)
 			Case PelbenorGuiMode.Limited
 				Me.Browser.Top = 10
 				Me.MinimumSize = New System.Drawing.Size(200, 140)
