@@ -8,17 +8,20 @@ Namespace TextGRABSDKLib
         ' The word at (x, y): a text box's word at that character, a label's text; Nothing when the
         ' window there gives no text, windowTitle then names that window ("" for no window of ours).
         Public Function CaptureWordFromPoint(ByVal x As Integer, ByVal y As Integer, ByRef windowTitle As String) As String
-            Dim forms As FormCollection = Application.OpenForms, t As String = "", word As String = Nothing
-            If forms.Count > 0 AndAlso forms(0).InvokeRequired Then
-                forms(0).Invoke(New MethodInvoker(Sub() word = CaptureWordFromPoint(x, y, t)))
-                windowTitle = t
-                Return word
-            End If
-            Dim p As New Point(x, y), c As Control = Nothing
-            For Each f As Form In forms
-                If f.Visible AndAlso f.Bounds.Contains(p) Then c = f
+            Dim p As New Point(x, y), f As Form = Nothing, t As String = "", word As String = Nothing
+            For Each o As Form In Application.OpenForms
+                If o.Visible AndAlso o.Bounds.Contains(p) Then f = o
             Next
-            windowTitle = If(c Is Nothing, "", c.Text)
+            If f IsNot Nothing Then
+                Dim read As MethodInvoker = Sub() word = _readAt(f, p, t)
+                If f.InvokeRequired Then f.Invoke(read) Else read()
+            End If
+            windowTitle = t
+            Return word
+        End Function
+
+        Private Shared Function _readAt(ByVal c As Control, ByVal p As Point, ByRef title As String) As String
+            title = c.Text
             While c IsNot Nothing
                 If TypeOf c Is TextBoxBase Then Return WordAt(c.Text, DirectCast(c, TextBoxBase).GetCharIndexFromPosition(c.PointToClient(p)))
                 If TypeOf c Is Label Then Return c.Text
