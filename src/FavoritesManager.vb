@@ -172,8 +172,8 @@ Public Class FavoritesManager
 
         For i = 0 To slNames.Length - 1
             fLoad = New FavoriteDefinition()
-            fLoad.DefinitionID = rKey.OpenSubKey(slNames(i)).GetValue("DefinitionId", "")
-            fLoad.RetrieverID = rKey.OpenSubKey(slNames(i)).GetValue("RetrieverId", "")
+            fLoad.DefinitionID = rKey.OpenSubKey(slNames(i)).GetValue("DefinitionID", "")
+            fLoad.RetrieverID = rKey.OpenSubKey(slNames(i)).GetValue("RetrieverID", "")
             fLoad.Position = rKey.OpenSubKey(slNames(i)).GetValue("Position", "")
             _collFavorites.Add(fLoad)
         Next
