@@ -46,10 +46,10 @@ Public Class FavoritesAndCommandsTests
         Dim closer As New Timer With {.Interval = 200}
         AddHandler closer.Tick, Sub()
                                     For Each f As Form In Application.OpenForms
-                                        If TypeOf f Is dlgSettings Then
+                                        If TypeOf f Is dlgSettings AndAlso f.Visible Then
                                             closer.Stop()
                                             shownTab = CType(f, dlgSettings).TabControl1.SelectedIndex
-                                            f.Close()
+                                            f.DialogResult = DialogResult.Cancel
                                             Exit For
                                         End If
                                     Next
