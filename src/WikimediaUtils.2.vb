@@ -227,7 +227,7 @@ Partial Public Class WikimediaUtils
         '   Definitions samples
         '<------------------------>
 
-        p_rusersText = Regex.Replace(p_rusersText, "{{пример\|([^}]+)(\|)?([^}]*?)}}", "<i>• $1 </i><cite>$3</cite>", RegexOptions.Compiled)
+        p_rusersText = Regex.Replace(p_rusersText, "{{пример\|([^}|]+)(\|)?([^}]*?)}}", "<i>• $1 </i><cite>$3</cite>", RegexOptions.Compiled)
 
         ' This cleanup marker carries no content and is removed outright.
         p_rusersText = Regex.Replace(p_rusersText, "{{чистить}}", "", RegexOptions.IgnoreCase Or RegexOptions.Compiled)

@@ -300,7 +300,7 @@ Partial Public Class WikimediaUtils
         'convert ' strings for Bold Italicized text
         out = Regex.Replace(out _
             , "'''(.*?)'''" _
-            , "<i>$1</i>" _
+            , "<b>$1</b>" _
             , RegexOptions.Multiline Or RegexOptions.Compiled)
         'convert ' strings for Italicized text
         out = Regex.Replace(out _
@@ -489,7 +489,7 @@ Partial Public Class WikimediaUtils
         'NOTE this could become a real performance issue!!!!!!!
 
         out = Regex.Replace(out + vbCrLf _
-        , "((#.*?\n)+)" _
+        , "(?m)((^#.*?\n)+)" _
         , "<ol>" & vbCrLf & "$1" & vbCrLf & "</ol>" & vbCrLf _
         , RegexOptions.Singleline _
     )
