@@ -45,6 +45,7 @@ Public Class InstallerHelper
 
     Public Overloads Overrides Sub Uninstall(ByVal savedState As System.Collections.IDictionary)
 
+        MyBase.Uninstall(savedState)
     End Sub
 
     ''' <summary>
@@ -57,6 +58,7 @@ Public Class InstallerHelper
         _initializeSettings()
 
         Dim sTargetDir As String = Context.Parameters("TargetDir")
+        If sTargetDir <> "" Then _getPelbenorRegistry.CreateSubKey("Settings").SetValue("RootPath", sTargetDir)
         ' A missing parameter yields Nothing, which compares unequal to "1" and gives False.
         Dim bInstallToolbarIE As Boolean = Context.Parameters("InstallToolbarIE") = "1"
         Dim bInstallToolbarFF As Boolean = Context.Parameters("InstallToolbarFF") = "1"
@@ -82,7 +84,15 @@ Public Class InstallerHelper
         ' without waiting for a response.
         Dim sFullWebURL As String = BaseWebURL + "handlers/RegisterEvent.ashx?EventID=" + CInt(ServerCommunicator.EnumPelbenorEvents.StartInstall).ToString() + "&EventDescription=" & _getInstallationGUID() & ":" & CInt(ChannelID)
         Dim req5 As System.Net.HttpWebRequest = System.Net.HttpWebRequest.Create(sFullWebURL)
-        req5.BeginGetResponse(Nothing, "")
+        req5.BeginGetResponse(AddressOf _closeResponse, req5)
+    End Sub
+
+    ' Closes an answer nobody reads: an open one holds one of the two connections a server gets.
+    Private Shared Sub _closeResponse(ByVal result As IAsyncResult)
+        Try
+            CType(result.AsyncState, System.Net.HttpWebRequest).EndGetResponse(result).Close()
+        Catch ex As System.Exception
+        End Try
     End Sub
 
     Private Sub _registerUser()
@@ -96,7 +106,7 @@ Public Class InstallerHelper
         Dim req5 As System.Net.HttpWebRequest = System.Net.HttpWebRequest.Create(sFullWebURL)
         Utils.Log("RegisterUserURL: " & sFullWebURL)
         Try
-            req5.BeginGetResponse(Nothing, "")
+            req5.BeginGetResponse(AddressOf _closeResponse, req5)
             ' Gives the asynchronous request a second before setup continues. Errors are
             ' swallowed, so a failed registration does not abort the install.
             System.Threading.Thread.Sleep(1000)
@@ -126,7 +136,7 @@ Public Class InstallerHelper
 
     Private Function _getPelbenorRegistry() As RegistryKey
         ' CreateSubKey opens the key when it exists and creates it otherwise.
-        Return Registry.CurrentUser.CreateSubKey("Software").CreateSubKey("ZenveraClient")
+        Return Registry.CurrentUser.CreateSubKey("Software").CreateSubKey("WikitupClient")
     End Function
 
     Private Sub InstallerHelper_BeforeUninstall(ByVal sender As Object, ByVal e As System.Configuration.Install.InstallEventArgs) Handles Me.BeforeUninstall
@@ -161,7 +171,7 @@ Public Class InstallerHelper
         For Each s In cols
 
             ' Input languages that Utils cannot map to a locale are skipped.
-            l = Utils.LocaleFromLanguageCode(s.Culture.TwoLetterISOLanguageName, False)
+            l = Utils.LocaleFromLanguageCode(s.Culture.TwoLetterISOLanguageName, True)
             If l Is Nothing Then
                 Continue For
             End If

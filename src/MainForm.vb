@@ -271,6 +271,7 @@ Public Class MainForm
         Diagnostics.Process.Start(Settings.Instance.BaseWebURL & "forum/")
     End Sub
     Private Sub UpgradeToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UpgradeToolStripMenuItem.Click
+        UpgradeCheckTimer_Tick(sender, e)
     End Sub
     Private Sub InviteFriendMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InviteFriendMenuItem.Click
         frmInviteFriends.ShowDialog()

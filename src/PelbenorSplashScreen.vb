@@ -1,3 +1,2 @@
 Public Class PelbenorSplashScreen
-    Inherits Form
 End Class
