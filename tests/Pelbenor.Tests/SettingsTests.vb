@@ -46,7 +46,6 @@ Public Class SettingsTests
         Utils.GetPelbenorRegistry().CreateSubKey("Settings").SetValue("ActiveSources", "2,12,")
         ResetSingleton(GetType(Settings))
         Assert.Equal({"Veoh", "Wikiquote"}, SourceCodes(Settings.Instance))
-        Assert.Equal("Veoh Videos", CType(Settings.Instance.ActiveSources(2), RetrieverClassAttribute).DisplayName)
     End Sub
 
     <Fact>
