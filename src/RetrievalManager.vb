@@ -614,7 +614,7 @@ Public Class RetrievalManager
         Log("ShowNewDefinition for: " & definitionDisplayParams.DefinitionId)
 
         _frmPelbenor.SmallWaitPicture.Visible = definitionDisplayParams.Working
-        Dim oParams(4) As Object
+        Dim oParams() As Object = {"", "", "", "", ""} ' Mono's InvokeScript fails on Nothing arguments
         Dim nHeight As Integer
 
         If definitionDisplayParams.Definition.Length > 0 Then

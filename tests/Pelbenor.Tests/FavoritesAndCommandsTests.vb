@@ -47,9 +47,9 @@ Public Class FavoritesAndCommandsTests
         AddHandler closer.Tick, Sub()
                                     For Each f As Form In Application.OpenForms
                                         If TypeOf f Is dlgSettings AndAlso f.Visible Then
-                                            closer.Stop()
+                                            ' Closed on the tick after it is seen, once its modal loop runs.
+                                            If shownTab >= 0 Then closer.Stop() : f.DialogResult = DialogResult.Cancel
                                             shownTab = CType(f, dlgSettings).TabControl1.SelectedIndex
-                                            f.DialogResult = DialogResult.Cancel
                                             Exit For
                                         End If
                                     Next
