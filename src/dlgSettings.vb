@@ -41,6 +41,7 @@ Public Class dlgSettings
 
     Private Sub _loadSettings()
         cbUseCoolirisWallVideo.Checked = Settings.Instance.UseCoolirisWallVideo
+        cbUseCoolirisWallPictures.Checked = Settings.Instance.UseCoolirisWallPictures
         cbExpandFirstDefinition.Checked = Settings.Instance.ExpandFirstDefinition
         cbShowSplashScreen.Checked = Settings.Instance.ShowSplashScreen
         cbShowWikiStubs.Checked = Settings.Instance.ShowStubs
