@@ -1,6 +1,7 @@
 Imports System.Reflection
 
 Public Class MediaRetrieverTests
+    Implements IDisposable
     Private Shared ReadOnly AllTypes As Type() = {GetType(YouTubeRetriever), GetType(BlipTvRetriever), GetType(VeohRetriever), GetType(VimeoRetriever), GetType(PicasaRetriever), GetType(SoundCloudRetriever)}
 
     ''' <summary>
@@ -23,6 +24,12 @@ Public Class MediaRetrieverTests
         got.RemoveAt(got.Count - 1)
         Return got
     End Function
+
+    ' Other tests expect the system proxy.
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Settings.Instance.UseProxy = False
+        Settings.Instance.InvalidateProxy()
+    End Sub
 
     Private Shared Sub Fresh(Optional ByVal wall As Boolean = False)
         FreshRegistry()
