@@ -33,6 +33,7 @@ Module StubServer
             l.Stop()
             _process = Process.Start(New ProcessStartInfo("mono", """" & Path.Combine(RepoRoot, "stubs/WebService/bin/Debug/net48/PelbenorStubServer.exe") & """ " & _port & " """ & DataDir & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
             AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() _process.Kill()
+            AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() _process.Kill()
             _process.StandardOutput.ReadLine()
         End If
         Settings.Instance.UseProxy = True
