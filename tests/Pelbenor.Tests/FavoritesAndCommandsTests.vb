@@ -46,10 +46,10 @@ Public Class FavoritesAndCommandsTests
         Dim closer As New Timer With {.Interval = 200}
         AddHandler closer.Tick, Sub()
                                     For Each f As Form In Application.OpenForms
-                                        If TypeOf f Is dlgSettings Then
-                                            closer.Stop()
+                                        If TypeOf f Is dlgSettings AndAlso f.Visible Then
+                                            ' Closed on the tick after it is seen, once its modal loop runs.
+                                            If shownTab >= 0 Then closer.Stop() : f.DialogResult = DialogResult.Cancel
                                             shownTab = CType(f, dlgSettings).TabControl1.SelectedIndex
-                                            f.Close()
                                             Exit For
                                         End If
                                     Next
