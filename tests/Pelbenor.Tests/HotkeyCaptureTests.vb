@@ -41,7 +41,7 @@ Public Class HotkeyCaptureTests
             Assert.True(Send(&H205))
             Send(&H101, Keys.ControlKey)
             Assert.False(Send(&H204))
-            Assert.Equal({PelbenorGuiMode.Full}, rec.Retrievals)
+            Assert.Equal("Full", String.Join(",", rec.Retrievals))
             h.EnableMonitoring(False)
             Send(&H100, Keys.ControlKey)
             Assert.False(Send(&H204))
@@ -66,7 +66,7 @@ Public Class HotkeyCaptureTests
             Cursor.Position = New Point(7, 7)
             Send(&H200)
             Pump(2300)
-            Assert.Equal({PelbenorGuiMode.Limited}, rec.Retrievals)
+            Assert.Equal("Limited", String.Join(",", rec.Retrievals))
         Finally
             h.StopMonitoring()
         End Try
