@@ -31,7 +31,7 @@ Public Class HotkeyCaptureTests
     End Sub
 
     <Fact>
-    Public Sub HotkeyRightClickIsSwallowedAndStartsOneFullLookupOnlyWhileCaptureIsOn()
+    Public Sub HotkeyRightClickIsSwallowedAndMonitorEventsStartFullLookupsOnlyWhileCaptureIsOn()
         Dim rec As New Recorder, h As HookForm = NewMonitor(rec, Keys.ControlKey)
         Try
             Assert.False(Send(&H204))
@@ -42,10 +42,16 @@ Public Class HotkeyCaptureTests
             Send(&H101, Keys.ControlKey)
             Assert.False(Send(&H204))
             Assert.Equal("Full", String.Join(",", rec.Retrievals))
+            Dim monitor As WMonitorXLib.WMonitorXClass = GetType(HookForm).GetField("_wMonitor", NP).GetValue(h)
+            monitor.Notify(0, 5, 6, 50, 60)
+            Pump(50)
+            Assert.Equal("Full,Full", String.Join(",", rec.Retrievals))
             h.EnableMonitoring(False)
             Send(&H100, Keys.ControlKey)
             Assert.False(Send(&H204))
-            Assert.Single(rec.Retrievals)
+            monitor.Notify(0, 5, 6, 50, 60)
+            Pump(50)
+            Assert.Equal(2, rec.Retrievals.Count)
         Finally
             h.StopMonitoring()
         End Try
