@@ -357,6 +357,8 @@ Public Class MainForm
     End Sub
 
     Private Sub UpgradeCallbackHandler(ByVal asynchronousResult As IAsyncResult)
+        ' On the UI thread, so the download's completion shows the balloon and the timer can tick.
+        If InvokeRequired Then BeginInvoke(New AsyncCallback(AddressOf UpgradeCallbackHandler), asynchronousResult) : Exit Sub
         Try
             ' State of request is asynchronous.
             Dim myRequestState As RequestState = CType(asynchronousResult.AsyncState, RequestState)

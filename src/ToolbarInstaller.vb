@@ -14,12 +14,17 @@ Public Class ToolbarInstaller
                     Dim scope As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Microsoft\Internet Explorer\SearchScopes\Pelbenor")
                     scope.SetValue("DisplayName", "Pelbenor")
                     scope.SetValue("URL", "pelbenor://{searchTerms}/")
+                    scope.Flush()
                 Case "InstallHomePage"
-                    Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Microsoft\Internet Explorer\Main").SetValue("Start Page", Settings.Instance.BaseWebURL)
+                    Dim ie As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Microsoft\Internet Explorer\Main")
+                    ie.SetValue("Start Page", Settings.Instance.BaseWebURL)
+                    ie.Flush()
                 Case Else
                     Utils.Log(sFlag & ": no toolbar is available for this browser; skipped")
             End Select
             key.SetValue(sFlag, False)
+            ' Mono's registry is written on Flush or at a normal exit only.
+            key.Flush()
         Next
     End Sub
 End Class
