@@ -7,15 +7,28 @@ Public Class PopupTests
         End While
     End Sub
 
+    ''' <summary>
+    ''' Waits for the retrieval a history step or lookup started to end, so none is left running.
+    ''' </summary>
+    Private Sub Settle(ByVal rm As RetrievalManager)
+        Dim worker As ComponentModel.BackgroundWorker = GetType(RetrievalManager).GetField("_worker", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(rm)
+        Dim until As DateTime = DateTime.Now.AddSeconds(5)
+        Do
+            Pump(50)
+        Loop While worker.IsBusy AndAlso DateTime.Now < until
+    End Sub
+
     Private Sub Look(ByVal rm As RetrievalManager, ByVal term As String)
         rm.RetrieveAndDisplay(term)
-        Pump(200)
+        Settle(rm)
     End Sub
 
     <Fact>
     Public Sub HistoryWalksBackAndForwardAndANewTermDropsTheForwardEntries()
         FreshRegistry()
         Utils.GetPelbenorRegistry().CreateSubKey("Settings").SetValue("RegistrationOffered", True)
+        Utils.GetPelbenorRegistry().CreateSubKey("Settings").SetValue("ActiveSources", CInt(RegisteredRetrieverClassesEnum.Wikipedia) & ",")
+        StubServer.Use()
         ResetSingleton(GetType(RetrievalManager))
         Dim rm As RetrievalManager = RetrievalManager.Instance
         Try
@@ -23,22 +36,26 @@ Public Class PopupTests
             Look(rm, "two")
             Look(rm, "three")
             rm.HistoryBack()
+            Settle(rm)
             rm.HistoryBack()
+            Settle(rm)
             Assert.Equal("one", rm.LastSearchedTerm)
             Assert.Equal("one", rm.frmPelbenor.tbTerm.Text)
             rm.HistoryBack()
             Assert.Equal("one", rm.LastSearchedTerm)
             rm.HistoryForward()
+            Settle(rm)
             Assert.Equal("two", rm.LastSearchedTerm)
             Look(rm, "four")
             rm.HistoryForward()
             Assert.Equal("four", rm.LastSearchedTerm)
             Look(rm, "four")
             rm.HistoryBack()
+            Settle(rm)
             Assert.Equal("two", rm.LastSearchedTerm)
         Finally
-            rm.CancelRetrieval()
-            Pump(300)
+            Settings.Instance.UseProxy = False
+            Settings.Instance.InvalidateProxy()
         End Try
     End Sub
 
@@ -46,6 +63,8 @@ Public Class PopupTests
     Public Sub RestoreHeightAfterInviteCommandPutsBackTheHeightBeforeTheInvite()
         FreshRegistry()
         Dim frm As PelbenorForm = RetrievalManager.Instance.frmPelbenor
+        frm.Show()
+        frm.Hide()
         frm.Height = 300
         Dim manager As New InviteAFriendManager()
         manager.ResizeFormIfNeeded(frm)

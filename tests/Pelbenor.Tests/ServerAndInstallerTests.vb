@@ -65,7 +65,10 @@ Friend Class LoopbackProxy
         Dim d As New Dictionary(Of String, NameValueCollection)
         For i As Integer = 1 To n
             Dim u As Uri = NextRequest()
-            Assert.Equal("www.lookupclient.example", u.Host)
+            ' Other tests' lookups may still send requests, and exception reports: only the rest count.
+            While u.Host <> "www.lookupclient.example" OrElse Web.HttpUtility.ParseQueryString(u.Query)("EventID") = "1"
+                u = NextRequest()
+            End While
             d(u.AbsolutePath) = Web.HttpUtility.ParseQueryString(u.Query)
         Next
         Return d

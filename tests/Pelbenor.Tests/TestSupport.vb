@@ -15,7 +15,12 @@ Module TestSupport
     ''' Empties the program's registry key and forgets the singletons that read it.
     ''' </summary>
     Sub FreshRegistry()
-        Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software").DeleteSubKeyTree("WikitupClient", False)
+        ' The keys stay: Mono's registry keeps handles of deleted keys and fails to save them later.
+        Dim key As Microsoft.Win32.RegistryKey = Utils.GetPelbenorRegistry().CreateSubKey("Settings")
+        For Each sName As String In key.GetValueNames()
+            key.DeleteValue(sName)
+        Next
+        Utils.GetPelbenorRegistry().DeleteSubKeyTree("Favorites", False)
         ResetSingleton(GetType(Settings))
         ResetSingleton(GetType(FavoritesManager))
         ResetSingleton(GetType(RetrieversManager))
