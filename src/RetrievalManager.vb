@@ -129,7 +129,7 @@ Public Class RetrievalManager
             _worker.ReportProgress(ReportProgressStage.STARTED, "") 'a word was captured, start the progress bar/show the form
 
             ' A term the same as the last one is looked up again only in full mode.
-            If _term <> "" And (_term <> _lastTerm Or _currentGUIMode = PelbenorGuiMode.FULL) Then
+            If (_term <> "" Or _currentGUIMode = PelbenorGuiMode.FULL) And (_term <> _lastTerm Or _currentGUIMode = PelbenorGuiMode.FULL) Then
                 ' This waits at most 100 ms for the UI thread to show the form, then continues
                 ' either way.
                 _evtFormShownCanStartRetrieval.WaitOne(100) 'wait for the form to show or timeout

@@ -116,9 +116,11 @@ Partial Public Class WikimediaUtils
     End Function
 
     Private Shared Function _xxxOfTemplateEvaluator(ByVal m As Text.RegularExpressions.Match) As String
-        Dim a As List(Of String) = _templateArgs(m.Groups(2).Value)
-        If a.Count = 0 Then Return "<i>" & m.Groups(1).Value & "</i>"
-        Return "<i>" & m.Groups(1).Value & "</i> " & _termLink(If(a.Count > 1, a(1), ""), a(0))
+        ' Matched right to left, group 2 may run on past this template's "}}": that rest stays as it was.
+        Dim k As Integer = m.Groups(2).Value.IndexOf("}}"), rest As String = If(k < 0, "", m.Groups(2).Value.Substring(k + 2) & "}}")
+        Dim a As List(Of String) = _templateArgs(If(k < 0, m.Groups(2).Value, m.Groups(2).Value.Substring(0, k)))
+        If a.Count = 0 Then Return "<i>" & m.Groups(1).Value & "</i>" & rest
+        Return "<i>" & m.Groups(1).Value & "</i> " & _termLink(If(a.Count > 1, a(1), ""), a(0)) & rest
     End Function
 
     Private Shared Function _formOfTemplateEvaluator(ByVal m As Text.RegularExpressions.Match) As String

@@ -95,7 +95,7 @@ Public Class Engine
 	End Sub
 
 	Public Sub Reload(o As ReloadOption) Implements INavigation.Reload
-		Go(Page.Url)
+		If Page.Url.StartsWith("http") Then Go(Page.Url) Else Finish(Page.Url) ' Mono refreshes a control whose form a modal dialog disables: keep a page given as text.
 	End Sub
 
 	Public Function Back() As Boolean Implements INavigation.Back, INavigation.Forward

@@ -42,6 +42,7 @@ Partial Module Program
         For i = 1 To a.Length
             For j = 1 To b.Length
                 d(i, j) = Math.Min(Math.Min(d(i - 1, j) + 1, d(i, j - 1) + 1), d(i - 1, j - 1) + If(a(i - 1) = b(j - 1), 0, 1))
+                If i > 1 AndAlso j > 1 AndAlso a(i - 1) = b(j - 2) AndAlso a(i - 2) = b(j - 1) Then d(i, j) = Math.Min(d(i, j), d(i - 2, j - 2) + 1)
             Next
         Next
         Return d(a.Length, b.Length)
