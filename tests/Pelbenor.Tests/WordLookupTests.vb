@@ -35,6 +35,8 @@ Public Class WordLookupTests
     Private Shared Function Lookup(ByVal term As String, ByVal done As Func(Of String, Boolean)) As String
         SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         ResetSingleton(GetType(RetrievalManager))
+        RetrievalManager.Instance.ActivatePelbenorWindow() ' the popup is open before a term is typed, as from the tray
+        Application.DoEvents()
         RetrievalManager.Instance.RetrieveAndDisplay(term)
         Return PumpUntil(done)
     End Function
@@ -58,7 +60,7 @@ Public Class WordLookupTests
         Assert.DoesNotContain("Wiktionary", page)
 
         Utils.HandlePelbenorCmdProtocol("pelbenorcmd://showmore/")
-        page = PumpUntil(Function(p) p.Contains("""wiktionarytranslateddefinitionretriever_enwiktionary_fr"""))
+        page = PumpUntil(Function(p) p.Contains("A round fruit") AndAlso p.Contains("Du vieil anglais"))
         closer.Stop()
         Assert.Contains("A round fruit with red, yellow or green skin", page)
         Assert.Contains("French: pomme feminine", page)
