@@ -136,7 +136,7 @@ Public NotInheritable Class PelbenorForm
         Browser.Document.InvokeScript("resizeObjects", args)
     End Sub
 
-	Private Sub PelbenorForm_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate
+	Private Sub PelbenorForm_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate, Me.VisibleChanged
 		_frmMain.OpenToolStripMenuItem.Enabled = True
 	End Sub
 
@@ -441,8 +441,7 @@ Public NotInheritable Class PelbenorForm
 
 			' _configureFormGUI reads these values to restore the size when switching back to Full
 			' mode.
-			_lastFormSize.X = Me.Width
-			_lastFormSize.Y = Me.Height
+			If _currentGUIMode = PelbenorGuiMode.Full Then _lastFormSize = New Drawing.Point(Me.Width, Me.Height)
 
 		Catch ex As Exception
 			LogException(Me.GetType(), System.Reflection.MethodBase.GetCurrentMethod, ex, True)
@@ -739,6 +738,7 @@ Public NotInheritable Class PelbenorForm
 				Me.Width = _lastFormSize.X
 				Me.Height = _lastFormSize.Y
 				Me.Opacity = 1
+				PelbenorForm_Resize(Nothing, Nothing)
 			Case PelbenorGuiMode.Limited
 				Me.Browser.Top = 10
 				Me.MinimumSize = New System.Drawing.Size(200, 140)
