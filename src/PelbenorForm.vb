@@ -136,7 +136,7 @@ Public NotInheritable Class PelbenorForm
         Browser.Document.InvokeScript("resizeObjects", args)
     End Sub
 
-	Private Sub PelbenorForm_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate, Me.VisibleChanged
+	Private Sub PelbenorForm_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate
 		_frmMain.OpenToolStripMenuItem.Enabled = True
 	End Sub
 
