@@ -23,23 +23,46 @@ Public Class WordLookupTests
         Return ""
     End Function
 
-    Private Shared Function PumpUntil(ByVal done As Func(Of String, Boolean)) As String
+    Private Shared Function PumpUntil(ByVal done As Func(Of String, Boolean), Optional ByVal ms As Integer = 20000) As String
         Dim sw As Stopwatch = Stopwatch.StartNew()
-        Do Until done(PageText()) OrElse sw.ElapsedMilliseconds > 20000
+        Do Until done(PageText()) OrElse sw.ElapsedMilliseconds > ms
             Application.DoEvents()
             Thread.Sleep(20)
         Loop
         Return PageText()
     End Function
 
+    ' Hands the worker's progress to the popup's window, which lives on this test's thread (Mono's
+    ' WindowsFormsSynchronizationContext posts to one control, made by whichever thread came first).
+    Private Class PopupContext
+        Inherits SynchronizationContext
+        Private ReadOnly _popup As Control = RetrievalManager.Instance.frmPelbenor
+        Public Overrides Sub Post(ByVal d As SendOrPostCallback, ByVal state As Object)
+            _popup.BeginInvoke(d, state)
+        End Sub
+    End Class
+
+    Private Shared _previousContext As SynchronizationContext
+
+    ' Looks the term up and pumps until done holds and the run is over or paused for "Give me more".
     Private Shared Function Lookup(ByVal term As String, ByVal done As Func(Of String, Boolean)) As String
-        SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+        _previousContext = SynchronizationContext.Current
         ResetSingleton(GetType(RetrievalManager))
         RetrievalManager.Instance.ActivatePelbenorWindow() ' the popup is open before a term is typed, as from the tray
         Application.DoEvents()
+        SynchronizationContext.SetSynchronizationContext(New PopupContext())
         RetrievalManager.Instance.RetrieveAndDisplay(term)
-        Return PumpUntil(done)
+        Return PumpUntil(Function(p) done(p) AndAlso Not RetrievalManager.Instance.IsBusy())
     End Function
+
+    ' Cancels the run (its waiting retrievers stop), hides the popup and forgets it, so no later test meets them.
+    Private Shared Sub EndLookup()
+        RetrievalManager.Instance.CancelRetrieval()
+        RetrievalManager.Instance.frmPelbenor.Hide()
+        PumpUntil(Function(p) False, 300)
+        SynchronizationContext.SetSynchronizationContext(_previousContext)
+        ResetSingleton(GetType(RetrievalManager))
+    End Sub
 
     <Fact>
     Public Sub AppleGivesBothLanguagesInBatchesAndOffersRegistrationOnce()
@@ -52,22 +75,28 @@ Public Class WordLookupTests
                                     Next
                                 End Sub
         closer.Start()
-        Dim page As String = Lookup("apple", Function(p) p.Contains("showMoreButton(True"))
-        Assert.Contains("The apple is the round fruit of the apple tree", page)
-        Assert.Contains("""wikipediatranslateddefinitionretriever_enwikipedia_en""", page)
-        Assert.Contains("La pomme est le fruit du pommier", page)
-        Assert.Contains("""wikipediatranslateddefinitionretriever_enwikipedia_fr""", page)
-        Assert.DoesNotContain("Wiktionary", page)
+        Try
+            Dim page As String = Lookup("apple", Function(p) p.Contains("showMoreButton(True"))
+            Assert.Contains("The apple is the round fruit of the apple tree", page)
+            Assert.Contains("""wikipediatranslateddefinitionretriever_enwikipedia_en""", page)
+            Assert.Contains("La pomme est le fruit du pommier", page)
+            Assert.Contains("""wikipediatranslateddefinitionretriever_enwikipedia_fr""", page)
+            Assert.DoesNotContain("Wiktionary", page)
 
-        Utils.HandlePelbenorCmdProtocol("pelbenorcmd://showmore/")
-        page = PumpUntil(Function(p) p.Contains("A round fruit") AndAlso p.Contains("Du vieil anglais"))
-        closer.Stop()
-        Assert.Contains("A round fruit with red, yellow or green skin", page)
-        Assert.Contains("French: pomme feminine", page)
-        Assert.Contains("Du vieil anglais æppel.", page)
-        Assert.Contains("La pomme est le fruit du pommier", page)
-        Assert.Equal(1, offered)
-        Assert.True(Settings.Instance.RegistrationOffered)
+            Utils.HandlePelbenorCmdProtocol("pelbenorcmd://showmore/")
+            page = PumpUntil(Function(p) p.Contains("A round fruit") AndAlso p.Contains("Du vieil anglais") AndAlso Not RetrievalManager.Instance.IsBusy())
+            Assert.Contains("A round fruit with red, yellow or green skin", page)
+            Assert.Contains("French: pomme feminine", page)
+            Assert.Contains("Du vieil anglais æppel.", page)
+            Assert.Contains("La pomme est le fruit du pommier", page)
+            Assert.Equal(1, offered)
+            Assert.True(Settings.Instance.RegistrationOffered)
+            Utils.HandlePelbenorCmdProtocol("pelbenorcmd://showmore/") ' the last retriever ("Did you mean?") runs to the end
+            PumpUntil(Function(p) Not RetrievalManager.Instance.IsBusy())
+        Finally
+            closer.Stop()
+            EndLookup()
+        End Try
     End Sub
 
     <Theory>
@@ -76,9 +105,13 @@ Public Class WordLookupTests
     <InlineData("", "Type a word in the box above and press Enter.")>
     Public Sub OtherTermsGiveTheirMessage(ByVal term As String, ByVal message As String)
         UseSettings(5, True)
-        Dim page As String = Lookup(term, Function(p) p.Contains(message) AndAlso p.Contains("showMoreButton(False"))
-        Assert.Contains(message, page)
-        Assert.DoesNotContain("Wikipedia", page)
+        Try
+            Dim page As String = Lookup(term, Function(p) p.Contains(message) AndAlso p.Contains("showMoreButton(False"))
+            Assert.Contains(message, page)
+            Assert.DoesNotContain("Wikipedia", page)
+        Finally
+            EndLookup()
+        End Try
     End Sub
 
     Private Shared Function Parse(ByVal wikitext As String, Optional ByVal lang As String = "en", Optional ByVal term As String = "apple") As String
