@@ -14,7 +14,10 @@ Module InstallUtil
         d.DoCallBack(AddressOf Run)
         ' The Windows Installer outlives the requests the custom action starts without waiting.
         Threading.Thread.Sleep(2000)
-        Return d.GetData("rc")
+        ' Unloading the domain saves the registry values the custom action wrote, as Mono does at a domain's end.
+        Dim iRc As Integer = d.GetData("rc")
+        AppDomain.Unload(d)
+        Return iRc
     End Function
 
     Sub Run()
