@@ -371,6 +371,7 @@ Public Class MainForm
             Dim responseStream As IO.Stream = myRequestState.response.GetResponseStream()
             Dim myStreamReader As TextReader = New StreamReader(responseStream)
             Dim sUpgradeURL As String = myStreamReader.ReadToEnd()
+            myRequestState.response.Close()
 
 
             If (sUpgradeURL.StartsWith("http://www.zenvera.example")) Then

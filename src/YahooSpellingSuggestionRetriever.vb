@@ -34,7 +34,7 @@ Public Class YahooSpellingSuggestionRetriever
                 Next
                 definition &= ", "
             Next
-            definition = definition.TrimEnd(", ")
+            definition = definition.TrimEnd(", ".ToCharArray())
             definition = _decorateDefinition(params.term, definition, sourceLocale, sourceLocale)
             _callback.Invoke(definition, _getDefinitionId(sourceLocale, sourceLocale), False, params.workerID, False)
         Else

@@ -144,6 +144,9 @@ Public Class ServerAndInstallerTests
             timer = _checkUpgrade(p)
             Assert.Equal(sSetup, p.NextRequest().ToString())
             Assert.False(timer.Enabled)
+            ' The answers were closed: the two connections a server gets are free for reports.
+            ServerCommunicator.Instance().ReportEvent(ServerCommunicator.EnumPelbenorEvents.NotFound, "after")
+            Assert.Equal("after", p.NextRequests(1)("/handlers/RegisterEvent.ashx")("EventDescription"))
         End Using
     End Sub
 

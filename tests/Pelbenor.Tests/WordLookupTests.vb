@@ -109,6 +109,7 @@ Public Class WordLookupTests
             Dim page As String = Lookup(term, Function(p) p.Contains(message) AndAlso p.Contains("showMoreButton(False"))
             Assert.Contains(message, page)
             Assert.DoesNotContain("Wikipedia", page)
+            Assert.DoesNotContain(" ,", page)
         Finally
             EndLookup()
         End Try
