@@ -140,6 +140,16 @@ Public NotInheritable Class PelbenorForm
 		_frmMain.OpenToolStripMenuItem.Enabled = True
 	End Sub
 
+	' Mono raises no Deactivate when the active form hides.
+	Private Sub PelbenorForm_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.VisibleChanged
+		If Not Visible AndAlso _frmMain IsNot Nothing Then PelbenorForm_Deactivate(sender, e)
+	End Sub
+
+	' Under X11 a maximize or restore arrives after Minimize_Maximize has laid the controls out.
+	Private Sub PelbenorForm_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SizeChanged
+		If _currentGUIMode = PelbenorGuiMode.Full AndAlso _collTabLabels IsNot Nothing Then PelbenorForm_Resize(sender, e)
+	End Sub
+
     ''' <summary>
     ''' Closing is cancelled so the form, its browser and its cache survive and can be shown again.
     ''' </summary>

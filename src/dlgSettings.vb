@@ -32,11 +32,12 @@ Public Class dlgSettings
         For Each la As Utils.Locale In Utils.SupportedGUILocales
             cbGUILanguage.Items.Add(la)
             ' The current UI culture's two-letter code picks the initial item. With no match,
-            ' nothing is selected.
+            ' the first one is selected.
             If (la.LanguageCode = Thread.CurrentThread.CurrentUICulture.TwoLetterISOLanguageName) Then
                 cbGUILanguage.SelectedIndex = cbGUILanguage.Items.Count - 1
             End If
         Next
+        If cbGUILanguage.SelectedIndex < 0 Then cbGUILanguage.SelectedIndex = 0
     End Sub
 
     Private Sub _loadSettings()

@@ -60,6 +60,41 @@ Public Class PopupTests
     End Sub
 
     <Fact>
+    Public Sub ASizeFromTheWindowManagerLaysOutFullModeOnly()
+        FreshRegistry()
+        ResetSingleton(GetType(RetrievalManager))
+        Dim frm As PelbenorForm = RetrievalManager.Instance.frmPelbenor
+        frm.Show()
+        frm.Size = New Drawing.Size(900, 700) ' as a maximize arrives under X11, after the form's own layout
+        Assert.Equal(898, frm.Browser.Width)
+        Assert.Equal(700 - 126, frm.Browser.Height)
+        frm.GUIMode = PelbenorGuiMode.Limited
+        frm.Height = 200
+        Assert.Equal(10, frm.Browser.Top)
+        frm.GUIMode = PelbenorGuiMode.Full
+        Assert.Equal(New Drawing.Size(900, 700), frm.Size)
+        frm.Hide()
+        ResetSingleton(GetType(RetrievalManager))
+    End Sub
+
+    <Fact>
+    Public Sub HidingThePopupEnablesTheTrayOpenItemAgain()
+        FreshRegistry()
+        Utils.GetPelbenorRegistry().CreateSubKey("Settings").SetValue("ShowSplashScreen", False)
+        Utils.GetPelbenorRegistry().CreateSubKey("Settings").SetValue("EnableHotkeyTextCapture", False)
+        ResetSingleton(GetType(RetrievalManager))
+        Using main As New MainForm()
+            main.Show() ' the tray form is open when the popup first loads
+            Dim frm As PelbenorForm = RetrievalManager.Instance.frmPelbenor
+            frm.Show()
+            main.OpenToolStripMenuItem.Enabled = False ' as the popup's activation leaves it
+            frm.Hide()
+            Assert.True(main.OpenToolStripMenuItem.Enabled)
+        End Using
+        ResetSingleton(GetType(RetrievalManager))
+    End Sub
+
+    <Fact>
     Public Sub RestoreHeightAfterInviteCommandPutsBackTheHeightBeforeTheInvite()
         FreshRegistry()
         Dim frm As PelbenorForm = RetrievalManager.Instance.frmPelbenor

@@ -49,6 +49,24 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
+    Public Sub OkWithNoInterfaceLanguageOfTheCultureSavesTheFirst()
+        FreshRegistry()
+        Dim previous As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentUICulture
+        Threading.Thread.CurrentThread.CurrentUICulture = Globalization.CultureInfo.InvariantCulture
+        Try
+            Using dlg As New dlgSettings()
+                dlg.Show()
+                dlg.OK_Button.PerformClick()
+                Assert.Equal(DialogResult.OK, dlg.DialogResult)
+            End Using
+            ResetSingleton(GetType(Settings))
+            Assert.Equal("en", Settings.Instance.GUICulture.Name)
+        Finally
+            Threading.Thread.CurrentThread.CurrentUICulture = previous
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ProxyIsAppliedToWebRequestsAndCleared()
         FreshRegistry()
         Dim target As New Uri("http://en.wikipedia.org/wiki/Apple")
