@@ -56,6 +56,8 @@ Public Class InviteAFriendManager
                 _f.PelbenorForm_Resize(Nothing, Nothing)
                 Application.DoEvents()
             Next
+            _f.Height = MINIMUM_HEIGHT_FOR_INVITEFRIENDS
+            _f.PelbenorForm_Resize(Nothing, Nothing)
         Else
             ' Recorded even without resizing, so a later restore keeps the current height.
             _originalFormHeight = _f.Height

@@ -1,7 +1,7 @@
 Public Class InviteAFriendRetriever
     Inherits DefinitionRetrieverBase
 
-    Const EMBED_TEMPLATE = "<script id=""invitebox-script"" type=""text/javascript"">   (function() {alert('gogoim'); var ib = document.createElement('script'); ib.type = 'text/javascript'; ib.async = true;ib.src = ('https:' == document.location.protocol ? 'https://' : 'http://') + 'invitebox.com/invitation/562/invitebox.js?key=YOUR_INVITEBOX_KEY';  var s = document.getElementsByTagName('script')[0];alert(s.parentNode.innerHTML); s.parentNode.insertBefore(ib, s);alert('intserted');})();</script>"
+    Const EMBED_TEMPLATE = "<script id=""invitebox-script"" type=""text/javascript"">   (function() {var ib = document.createElement('script'); ib.type = 'text/javascript'; ib.async = true;ib.src = ('https:' == document.location.protocol ? 'https://' : 'http://') + 'invitebox.com/invitation/562/invitebox.js?key=YOUR_INVITEBOX_KEY';  var s = document.getElementsByTagName('script')[0]; s.parentNode.insertBefore(ib, s);})();</script>"
 
     Sub New()
         MyBase.New("en")
@@ -16,7 +16,7 @@ Public Class InviteAFriendRetriever
 
         Dim results As Collection
 
-        If True Or Settings.Instance().TotalNumQueries Mod 100 = 0 Then
+        If Settings.Instance().TotalNumQueries Mod 100 = 0 Then
 
 
             Dim definition = EMBED_TEMPLATE.Replace("%DEFINITION_ID%", _getDefinitionId(_sourceLocale, _sourceLocale))

@@ -329,6 +329,9 @@ Public Class MainForm
             TaskbarNotificationIcon.BalloonTipIcon = ToolTipIcon.Info
             TaskbarNotificationIcon.BalloonTipTitle = Utils.GetResourceManager.GetString("lblUpgradeOfferTitle.Text")
             TaskbarNotificationIcon.ShowBalloonTip(0)
+        Else
+            UpgradeCheckTimer.Interval = 3600000  ' check again in one hour
+            UpgradeCheckTimer.Start()
         End If
     End Sub
 

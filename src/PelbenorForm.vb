@@ -151,9 +151,11 @@ Public NotInheritable Class PelbenorForm
 	End Sub
 
     ''' <summary>
-    ''' Closing is cancelled so the form, its browser and its cache survive and can be shown again.
+    ''' A close by the user is cancelled so the form, its browser and its cache survive and can be
+    ''' shown again. Any other close, such as the application's exit or a shutdown, goes ahead.
     ''' </summary>
     Private Sub PelbenorForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        If e.CloseReason <> CloseReason.UserClosing Then Exit Sub
         Me.Hide()
         e.Cancel = True
         Me.Opacity = 0
@@ -264,7 +266,10 @@ Public NotInheritable Class PelbenorForm
 		gp.AddLine(Me.Width - offset - X, Me.Height - X, offset + X, Me.Height - X)
 		gp.AddArc(New Rectangle(X, Me.Height - d - X, d, d), 90, 90)
 		gp.CloseFigure()
+		Dim oldRegion As System.Drawing.Region = Me.Region
 		Me.Region = New System.Drawing.Region(gp)
+		gp.Dispose()
+		If oldRegion IsNot Nothing Then oldRegion.Dispose()
 	End Sub
 
 #Region "Form Mouse Movement"

@@ -50,8 +50,8 @@ Public Class PelbenorTextUtils
         Dim firstletter As String
         Dim letterindex As Integer
         For letterindex = 0 To words.Length - 1
-            ' An empty word, from an empty term or a double space, makes Substring throw.
-            firstletter = words(letterindex).Substring(0,1)
+            ' An empty word, from an empty term or a double space, gives an empty first letter.
+            firstletter = Left(words(letterindex), 1)
             ' Non-letters are unchanged by ToUpper, so they pass.
             If Not firstletter.ToUpper.Equals(firstletter) Then
                 returnValue = False
@@ -72,7 +72,7 @@ Public Class PelbenorTextUtils
         words = term.Split(" ")
         Dim letterindex As Integer
         For letterindex = 0 To words.Length - 1
-            returnValue += words(letterindex).Substring(0, 1).ToUpper + words(letterindex).Substring(1) + " "
+            returnValue += Left(words(letterindex), 1).ToUpper + Mid(words(letterindex), 2) + " "
         Next
 
         Return returnValue.Trim

@@ -349,6 +349,8 @@ Public Class RetrievalManager
 
         'Check for internet connection, and display message in case of problems
         _performInternetCheck(workerID)
+        ' Without a connection every retriever already counts as finished, so none is started.
+        If _finishedRetrieversCount = _collRetrievers.Count Then Exit Sub
 
         Dim retrieverCount As Integer = 0
         ' The first batch is at least as large as the number of retrievers holding favorites, so
@@ -359,9 +361,9 @@ Public Class RetrievalManager
             _evtFavoritesFinished.Set()
         End If
 
-        ' The comparer ranks a favorite retriever before a non-favorite one and treats every other
-        ' pair as equal.
-        _collRetrievers.Sort(Function(l As DefinitionRetrieverBase, r As DefinitionRetrieverBase) If(l.IsFavorite AndAlso Not r.IsFavorite, -1, 0))
+        ' The comparer ranks a favorite retriever before a non-favorite one, on either side, and
+        ' treats every other pair as equal.
+        _collRetrievers.Sort(Function(l As DefinitionRetrieverBase, r As DefinitionRetrieverBase) If(l.IsFavorite = r.IsFavorite, 0, If(l.IsFavorite, -1, 1)))
 
         ServerCommunicator.Instance.RegisterSearch(term, _getActiveSearchType(), _termInputWay)
 
@@ -377,6 +379,8 @@ Public Class RetrievalManager
             If retrieverCount >= _maxRetrievers And retrieverCount < _collRetrievers.Count Then
                 Log("Reached max retrievers: " & retrieverCount & ". Waiting for MoreDefsNeeded event")
                 _evtMoreDefinitionsNeeded.WaitOne()
+                ' A new run wakes this one too: it leaves the new run's limit alone.
+                If workerID <> _currentWorkerID Then Exit Sub
                 _maxRetrievers += Settings.Instance.RetrieversBatchSize
             End If
         Next
@@ -394,7 +398,8 @@ Public Class RetrievalManager
         End If
 
         ' On a connection error, every retriever counts as finished and the display limit drops to
-        ' 1. Callbacks then report the end of retrieval, and no favorites are waited for.
+        ' 1. The error's callback then reports the end of retrieval without counting another
+        ' finished retriever, and no favorites are waited for.
         _finishedRetrieversCount = _collRetrievers.Count
         _maxDefinitionsToShow = 1
         _collUnfinishedFavorites.Clear()
@@ -410,7 +415,7 @@ Public Class RetrievalManager
         ' The error text is shown only in full mode, and it goes through the normal callback with
         ' full height.
         If _currentGUIMode = PelbenorGuiMode.FULL Then
-            NewDefinitionCallback(paramDefinition.Definition, paramDefinition.DefinitionId, False, workerID, True)
+            NewDefinitionCallback(paramDefinition.Definition, paramDefinition.DefinitionId, True, workerID, True)
         End If
 
     End Sub

@@ -45,7 +45,7 @@ Public MustInherit Class WikimediaTranslatedDefinitionRetriever
         Dim evtArray() As ManualResetEvent
 
         remoteSearchTerm = params.term.Replace(" ", "_")
-        remoteSearchTerm = params.term.Replace("&apos;", "'")
+        remoteSearchTerm = remoteSearchTerm.Replace("&apos;", "'")
 
         'Do the basic language here
         _continueOrWait(params.workerID, _getDefinitionId(_sourceLocale))
@@ -109,10 +109,11 @@ Public MustInherit Class WikimediaTranslatedDefinitionRetriever
                     evtArray(i) = CType(evtEvents(i + 1), ManualResetEvent)
                 Next
                 Utils.Log("Letting Threads Go")
-                _continueOrWait(params.workerID, _getDefinitionId(_sourceLocale))
                 ' Released only after all items are queued, so workers start together and the
-                ' event array is complete.
+                ' event array is complete, and before the wait below, so a stop there can't leave
+                ' the workers blocked on the gate.
                 _evtStartTranslationThreads.Set()
+                _continueOrWait(params.workerID, _getDefinitionId(_sourceLocale))
             End If
 
             'Now deal with the base locale
@@ -269,9 +270,8 @@ Public MustInherit Class WikimediaTranslatedDefinitionRetriever
         For Each m In reMatches
             lcl = LocaleFromLanguageCode(m.Groups(1).ToString, False)
             definition = m.Groups(2).ToString
-            ' If the article links the same language twice and the resulting locales compare
-            ' equal, Add throws.
-            returnDictionary.Add(lcl, definition)
+            ' If the article links the same language twice, the first link is kept.
+            If Not returnDictionary.ContainsKey(lcl) Then returnDictionary.Add(lcl, definition)
         Next
 
         Return returnDictionary

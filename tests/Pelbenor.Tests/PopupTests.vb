@@ -107,4 +107,37 @@ Public Class PopupTests
         Utils.HandlePelbenorCmdProtocol("pelbenorcmd://restoreheightafterinvite/")
         Assert.Equal(300, frm.Height)
     End Sub
+
+    <Fact>
+    Public Sub InviteRetrieverShowsItsInviteOnEveryHundredthQueryOnly()
+        FreshRegistry()
+        Dim rm As RetrievalManager = RetrievalManager.Instance
+        rm.EvtFavoritesFinished.Set()
+        rm.EvtContinueRetrieval.Set()
+        Dim got As New Collections.Concurrent.BlockingCollection(Of String)
+        Dim retriever As New InviteAFriendRetriever()
+        For Each n As Integer In {1, 100}
+            Utils.GetPelbenorRegistry().CreateSubKey("Settings").SetValue("TotalNumQueries", n)
+            retriever.AsyncGetDefinition("apple", rm.CurrentWorkerId, Function(d As String, id As String, more As Boolean, w As Integer, full As Boolean)
+                                                                          got.Add(d & "|" & more)
+                                                                          Return ""
+                                                                      End Function)
+        Next
+        Dim first As String = Nothing, hundredth As String = Nothing
+        Assert.True(got.TryTake(first, 5000) AndAlso got.TryTake(hundredth, 5000))
+        Assert.Equal("|False", first)
+        Assert.Contains("invitebox.js", hundredth)
+        Assert.DoesNotContain("alert(", hundredth)
+    End Sub
+
+    <Fact>
+    Public Sub AUserCloseOnlyHidesThePopupAndAShutdownClosesIt()
+        Dim frm As PelbenorForm = RetrievalManager.Instance.frmPelbenor
+        Dim byUser As New FormClosingEventArgs(CloseReason.UserClosing, False)
+        Dim byShutdown As New FormClosingEventArgs(CloseReason.WindowsShutDown, False)
+        CallPrivate(frm, "PelbenorForm_FormClosing", frm, byUser)
+        CallPrivate(frm, "PelbenorForm_FormClosing", frm, byShutdown)
+        Assert.True(byUser.Cancel)
+        Assert.False(byShutdown.Cancel)
+    End Sub
 End Class

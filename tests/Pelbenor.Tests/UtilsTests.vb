@@ -21,4 +21,12 @@ Public Class UtilsTests
         Assert.Contains(">Big Apple</a>", link)
         Assert.Equal("plain", PelbenorTextUtils.PelbenorDecodeString("plain"))
     End Sub
+
+    <Fact>
+    Public Sub TitleCaseTakesTermsWithEmptyWords()
+        Assert.True(PelbenorTextUtils.IsInTitleCase(""))
+        Assert.False(PelbenorTextUtils.IsInTitleCase("Ice  cream"))
+        Assert.Equal("Ice  Cream", PelbenorTextUtils.ToTitleCase("ice  cream"))
+        Assert.Equal("", PelbenorTextUtils.ToTitleCase(""))
+    End Sub
 End Class
