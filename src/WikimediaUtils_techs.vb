@@ -63,26 +63,26 @@ Partial Public Class WikimediaUtils
 
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-rimes-[^}]*?}}", "<h5 l=4><b>Rimes</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
 
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-nom-[^}]*?}}", "<h5 l=4><b>Nom commun</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-loc-nom-[^}]*?}}", "<h5 l=4><b>Locution nominale</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-nom-pr-[^}]*?}}", "<h5 l=4><b>Nom propre</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-prenom-[^}]*?}}", "<h5 l=4><b>Prenom</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-nom-fam-[^}]*?}}", "<h5 l=4><b>Nom de famille</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-nom-sciences-[^}]*?}}", "<h5 l=4><b>Nom scientifique</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-nom-verb-[^}]*?}}", "<h5 l=4><b>Nom verbal</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-verb-[^}]*?}}", "<h5 l=4><b>Verbe</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-nom-[^}]*?}}", "<h5 l=4><b>Nom commun</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-loc-verb-[^}]*?}}", "<h5 l=4><b>Locution verbale</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-verb-pr-[^}]*?}}", "<h5 l=4><b>Pronominal</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-adj-[^}]*?}}", "<h5 l=4><b>Adjectif</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-verb-[^}]*?}}", "<h5 l=4><b>Verbe</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-adj-(?!(?:dem|excl|indef|int|num|pos)-)[^}]*?}}", "<h5 l=4><b>Adjectif</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-loc-adj-[^}]*?}}", "<h5 l=4><b>Locution adjectivale</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-adv-[^}]*?}}", "<h5 l=4><b>Adverbe</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-loc-adv-[^}]*?}}", "<h5 l=4><b>Locution adverbiale</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-adv-pron-[^}]*?}}", "<h5 l=4><b>Adverbe pronominal</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-adv-[^}]*?}}", "<h5 l=4><b>Adverbe</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-aux-[^}]*?}}", "<h5 l=4><b>Auxiliaires</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-flex-adj-[^}]*?}}", "<h5 l=4><b>Forme d’adjectif</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-flex-adj-indef-[^}]*?}}", "<h5 l=4><b>Forme d’adjectif indefini</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-flex-adj-[^}]*?}}", "<h5 l=4><b>Forme d’adjectif</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-flex-adv-[^}]*?}}", "<h5 l=4><b>Forme d’adverbe</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-flex-art-[^}]*?}}", "<h5 l=4><b>Forme d’article</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-flex-art-(?!(?:def|indef|part)-)[^}]*?}}", "<h5 l=4><b>Forme d’article</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-flex-art-def-[^}]*?}}", "<h5 l=4><b>Forme d’article defini</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
         ' From here on, the section labels are inserted as plain text without the heading wrapper,
         ' so in the output they run into the surrounding text.
@@ -93,15 +93,15 @@ Partial Public Class WikimediaUtils
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-flex-loc-adj-[^}]*?}}", "Formes de locutions adjectivales", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-flex-loc-nom-[^}]*?}}", "Formes de locutions nominales", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-flex-loc-verb-[^}]*?}}", "Formes de locutions verbales", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-flex-nom-[^}]*?}}", "Formes de noms")
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-flex-nom-fam-[^}]*?}}", "Formes de noms de famille", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-flex-nom-pr-[^}]*?}}", "Formes de noms propres", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-flex-nom-[^}]*?}}", "Formes de noms")
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-flex-prep-[^}]*?}}", "Formes de prepositions", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-flex-pronom-[^}]*?}}", "Formes de pronoms", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-flex-pronom-int-[^}]*?}}", "Formes de pronoms indefinis", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-flex-pronom-indef-[^}]*?}}", "Formes de pronoms indefinis", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-flex-pronom-int-[^}]*?}}", "Formes de pronoms interrogatifs", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-flex-pronom-pers-[^}]*?}}", "Formes de pronoms personnels", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-flex-pronom-rel-[^}]*?}}", "Formes de pronoms relatifs", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-flex-pronom-[^}]*?}}", "Formes de pronoms", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-flex-suf-[^}]*?}}", "Formes de suffixes", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-flex-verb-[^}]*?}}", "Formes de verbes", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-pronom-dem-[^}]*?}}", "pronoms demonstratifs", System.Text.RegularExpressions.RegexOptions.Compiled)
@@ -128,20 +128,20 @@ Partial Public Class WikimediaUtils
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-adj-int-[^}]*?}}", "adjectifs interrogatifs", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-adj-num-[^}]*?}}", "adjectifs numeraux", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-adj-pos-[^}]*?}}", "adjectifs possessifs", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-conj-[^}]*?}}", "conjonctions", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-loc-conj-[^}]*?}}", "locutions conjonctives", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-conj-coord-[^}]*?}}", "conjonctions de coordination", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-conj-[^}]*?}}", "conjonctions", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-prep-[^}]*?}}", "prepositions", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-loc-prep-[^}]*?}}", "locutions prepositives", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-interj-[^}]*?}}", "interjections", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-loc-interj-[^}]*?}}", "locutions interjectives", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-onoma-[^}]*?}}", "onomatopees", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-prov-[^}]*?}}", "proverbes", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-loc-post-[^}]*?}}", "locutions postpositives", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-loc-phr-[^}]*?}}", "locutions phrases", System.Text.RegularExpressions.RegexOptions.Compiled)
         ' This takes any -loc- section still left in the text. The -loc- lines above it have
         ' already given their own sections a specific label.
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-loc-[^}]*?}}", "locutions", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-loc-post-[^}]*?}}", "locutions postpositives", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-loc-phr-[^}]*?}}", "locutions phrases", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-aff-[^}]*?}}", "Affixe", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-class-[^}]*?}}", "Classificateur", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-cont-[^}]*?}}", "Contraction", System.Text.RegularExpressions.RegexOptions.Compiled)
@@ -173,7 +173,7 @@ Partial Public Class WikimediaUtils
         ' This matches the exact name only and accepts no parameters.
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-trad-}}", "<h5 l=4><b>Traductions</b></h5>", System.Text.RegularExpressions.RegexOptions.Compiled)
 
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{pron-rég\|(.*?)\|(\s+?)}}", "$1: [$2]", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{pron-rég\|(.*?)\|(.*?)}}", "$1: [$2]", System.Text.RegularExpressions.RegexOptions.Compiled)
 
 
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-compos-[^}]*?}}", "Mots composes", System.Text.RegularExpressions.RegexOptions.Compiled)
@@ -181,8 +181,8 @@ Partial Public Class WikimediaUtils
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-gent-[^}]*?}}", "Gentiles", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-ant-[^}]*?}}", "Antonymes", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-apr-[^}]*?}}", "Mots apparentes", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-drv-[^}]*?}}", "Mots derives", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-drv-int-[^}]*?}}", "derives", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-drv-[^}]*?}}", "Mots derives", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-voc-[^}]*?}}", "Vocabulaire apparente", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-hyper-[^}]*?}}", "Hyperonymes", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-holo-[^}]*?}}", "Holonymes", System.Text.RegularExpressions.RegexOptions.Compiled)
@@ -191,18 +191,18 @@ Partial Public Class WikimediaUtils
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-tropo-[^}]*?}}", "Troponymes", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{-note-[^}]*?}}", "Notes", System.Text.RegularExpressions.RegexOptions.Compiled)
 
-        ' The grammar and usage templates below are matched by name prefix with no dash. For
-        ' example, {{m}} and {{m|fr}} both become <i>masculin</i>, and so does any other template
-        ' whose name starts with m and has not been replaced yet. These patterns are
-        ' case-sensitive, so capitalised names such as the regions further down are not caught
-        ' here.
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{m[^}]*?}}", "<i>masculin</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{f[^}]*?}}", "<i>feminin</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{c[^}]*?}}", "<i>commun</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{n[^}]*?}}", "<i>neutre</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
+        ' The grammar and usage templates below are matched by name prefix with no dash, except
+        ' the single letters and mf, which take the exact name: {{m}} and {{m|fr}} both become
+        ' <i>masculin</i>, while {{mpl}} and {{math}} are left for their own lines. These patterns
+        ' are case-sensitive, so capitalised names such as the regions further down are not
+        ' caught here.
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{m(?=[|}])[^}]*?}}", "<i>masculin</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{f(?=[|}])[^}]*?}}", "<i>feminin</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{c(?=[|}])[^}]*?}}", "<i>commun</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{n(?=[|}])[^}]*?}}", "<i>neutre</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{nsing[^}]*?}}", "<i>neutre singulier</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{mf[^}]*?}}", "<i>masculin et feminin identiques</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{mf?[^}]*?}}", "<i>masculin ou feminin</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{mf(?=[|}])[^}]*?}}", "<i>masculin et feminin identiques</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{mf\?[^}]*?}}", "<i>masculin ou feminin</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
         ' This matches only the bare {{s}} or {{singulier}}. The optional group allows no
         ' parameters, so {{s|fr}} is not matched by this line.
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{s(ingulier)?}}", "<i>singulier</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
@@ -212,20 +212,20 @@ Partial Public Class WikimediaUtils
         ' This matches the exact {{p}} only; a parameterised {{p|...}} is not matched here.
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{p}}", "<i>pluriel</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{inv[^}]*?}}", "<i>invariable</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{sp[^}]*?}}", "<i>singulier et pluriel identiques</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{sp(?!ec|ort)[^}]*?}}", "<i>singulier et pluriel identiques</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{msing[^}]*?}}", "<i>masculin singulier</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{mpl[^}]*?}}", "<i>masculin pluriel</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{fsing[^}]*?}}", "<i>feminin singulier</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{fpl[^}]*?}}", "<i>feminin pluriel</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{fn[^}]*?}}", "<i>feminin ou neutre</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{gen[^}]*?}}", "<i>generalement</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{gen(?!it|et)[^}]*?}}", "<i>generalement</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{accord[^}]*?}}", "<i>forme accordee</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{ablat[^}]*?}}", "<i>ablatif</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{accus[^}]*?}}", "<i>accusatif</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{allat[^}]*?}}", "<i>allatif</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{cardin[^}]*?}}", "<i>cardinal</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{coll[^}]*?}}", "<i>collectif</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{comp[^}]*?}}", "<i>comparatif</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{comp(?!os)[^}]*?}}", "<i>comparatif</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{datif[^}]*?}}", "<i>datif</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{exager[^}]*?}}", "<i>exageratif</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{genit[^}]*?}}", "<i>genitif</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
@@ -271,8 +271,8 @@ Partial Public Class WikimediaUtils
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{hapax[^}]*?}}", "<i>hapax</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{palind[^}]*?}}", "<i>palindrome</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{sigle[^}]*?}}", "<i>sigle</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{dim[^}]*?}}", "<i>diminutif</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{dim-lex[^}]*?}}", "<i>diminutif lexicalise</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{dim[^}]*?}}", "<i>diminutif</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{loc-la[^}]*?}}", "<i>locution latine</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{nom-depose[^}]*?}}", "<i>nom depose</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{ortho1990[^}]*?}}", "<i>(orthographe de 1990)</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
@@ -280,7 +280,7 @@ Partial Public Class WikimediaUtils
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{demo[^}]*?}}", "<i>demonstratif</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
         ' indec has to come before ind, whose prefix would otherwise claim it as <i>indefini</i>.
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{indec[^}]*?}}", "<i>indeclinable</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{ind[^}]*?}}", "<i>indefini</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{ind(?!en|us)[^}]*?}}", "<i>indefini</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{pers[^}]*?}}", "<i>personnel</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{poss[^}]*?}}", "<i>possessif</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{rela[^}]*?}}", "<i>relatif</i>", System.Text.RegularExpressions.RegexOptions.Compiled)
@@ -304,7 +304,7 @@ Partial Public Class WikimediaUtils
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{exag[^}]*?}}", "(Par exageration)", System.Text.RegularExpressions.RegexOptions.Compiled)
         ' The space belongs to the template name, and [^}]*? then takes any parameters after it.
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{par ext[^}]*?}}", "(Par extension)", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{fig[^}]*?}}", "(Figure)", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{fig(?!ure)[^}]*?}}", "(Figure)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{hyperb[^}]*?}}", "(Hyperbole)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{metaph[^}]*?}}", "(Par metaphore)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{meton[^}]*?}}", "(Par metonymie)", System.Text.RegularExpressions.RegexOptions.Compiled)
@@ -313,7 +313,7 @@ Partial Public Class WikimediaUtils
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{spec[^}]*?}}", "(Specialement)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{suite[^}]*?}}", "(Par suite)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{angl[^}]*?}}", "(Anglicisme)", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{arch[^}]*?}}", "(Archaisme)", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{arch(?!i)[^}]*?}}", "(Archaisme)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{arg[^}]*?}}", "(Argot)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{cour[^}]*?}}", "(Courant)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{pl-cour[^}]*?}}", "(Plus courant)", System.Text.RegularExpressions.RegexOptions.Compiled)
@@ -322,7 +322,7 @@ Partial Public Class WikimediaUtils
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{enfant[^}]*?}}", "(Langage enfantin)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{erot[^}]*?}}", "(Erotique)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{fam[^}]*?}}", "(Familier)", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{inf[^}]*?}}", "(Informel)", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{inf(?!o)[^}]*?}}", "(Informel)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{injur[^}]*?}}", "(Injurieux)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{interj[^}]*?}}", "(Interjection)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{iron[^}]*?}}", "(Ironique)", System.Text.RegularExpressions.RegexOptions.Compiled)
@@ -436,9 +436,9 @@ Partial Public Class WikimediaUtils
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{ecol.*?}}", "(Ecologie)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{econ.*?}}", "(Economie)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{educ.*?}}", "(Education)", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{elec.*?}}", "(Electricite)", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{electro.*?}}", "(Electronique)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{electrot.*?}}", "(Electrotechnique)", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{electro.*?}}", "(Electronique)", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{elec.*?}}", "(Electricite)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{equi.*?}}", "(Equitation)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{escrim.*?}}", "(Escrime)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{fanta.*?}}", "(Fantastique)", System.Text.RegularExpressions.RegexOptions.Compiled)
@@ -453,8 +453,8 @@ Partial Public Class WikimediaUtils
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{glaciol.*?}}", "(Glaciologie)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{gram.*?}}", "(Grammaire)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{herald.*?}}", "(Heraldique)", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{hist.*?}}", "(Histoire)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{histol.*?}}", "(Histologie)", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{hist.*?}}", "(Histoire)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{impr.*?}}", "(Imprimerie)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{indus.*?}}", "(Industrie)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{info.*?}}", "(Informatique)", System.Text.RegularExpressions.RegexOptions.Compiled)
@@ -468,8 +468,8 @@ Partial Public Class WikimediaUtils
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{mari.*?}}", "(Maritime)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{math.*?}}", "(Mathematiques)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{meca.*?}}", "(Mecanique)", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{mede.*?}}", "(Medecine)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{medecine non conv.*?}}", "(Medecine non conventionnelle)", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{mede.*?}}", "(Medecine)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{metal.*?}}", "(Metallurgie)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{meteorol.*?}}", "(Meteorologie)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{metrol.*?}}", "(Metrologie)", System.Text.RegularExpressions.RegexOptions.Compiled)
@@ -490,8 +490,8 @@ Partial Public Class WikimediaUtils
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{pedol.*?}}", "(Pedologie)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{philo.*?}}", "(Philosophie)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{photo.*?}}", "(Photographie)", System.Text.RegularExpressions.RegexOptions.Compiled)
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{phys.*?}}", "(Physique)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{physiol.*?}}", "(Physiologie)", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{phys.*?}}", "(Physique)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{poes.*?}}", "(Poesie)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{polit.*?}}", "(Politique)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{psychia.*?}}", "(Psychiatrie)", System.Text.RegularExpressions.RegexOptions.Compiled)
@@ -512,7 +512,8 @@ Partial Public Class WikimediaUtils
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{typog.*?}}", "(Typographie)", System.Text.RegularExpressions.RegexOptions.Compiled)
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{zool.*?}}", "(Zoologie)", System.Text.RegularExpressions.RegexOptions.Compiled)
 
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{siècle\|([^}]*?})}", "$1 siecle", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{siècle\|([^}]*?)}}", "$1 siecle", System.Text.RegularExpressions.RegexOptions.Compiled)
+        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{date\|([^|}]*)\|([^|}]*)\|([^|}]*)[^}]*}}", "$1 $2 $3")
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{date\|([^}]*?)}}", "$1", System.Text.RegularExpressions.RegexOptions.Compiled)
         ' These two match the exact names only and accept no parameters.
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{avJC}}", "av. J.-C", System.Text.RegularExpressions.RegexOptions.Compiled)
@@ -530,8 +531,6 @@ Partial Public Class WikimediaUtils
         ' for {{étyl|la|fr}} the evaluator receives "la|fr". There is no Singleline, so the
         ' template must close on the line where it opens.
         entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{étyl\|(.*?)}}", etylEvaluator, System.Text.RegularExpressions.RegexOptions.Compiled)
-
-        entryPoint = System.Text.RegularExpressions.Regex.Replace(entryPoint, "{{date\|(.*?)\|(.*?)\|(.*?)\|.*?}}", "$1 $2 $3")
 
         ' Any template that no line above recognises is returned unchanged, braces included.
         Return entryPoint

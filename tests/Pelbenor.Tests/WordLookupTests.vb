@@ -128,6 +128,16 @@ Public Class WordLookupTests
     End Sub
 
     <Fact>
+    Public Sub FrenchEntrySectionsAndLabelsGetTheirOwnText()
+        Dim html As String = Parse("== Français ==" & vbLf & "{{-nom-pr-|fr}}" & vbLf & "Paris {{mpl}} {{electro|fr}}, {{siècle|XVI}}, {{date|1|janvier|2000}}, {{pron-rég|Paris|pa.ʁi}}" & vbLf & _
+                                   "{{-verb-pr-|fr}} a" & vbLf & "{{-adj-dem-|fr}} b" & vbLf & "{{-flex-art-part-|fr}} c" & vbLf & "{{-flex-pronom-pers-|fr}} d" & vbLf & "{{-loc-phr-|fr}} e" & vbLf & "{{-flex-adj-indef-|fr}}" & vbLf & "f", "fr", "Paris")
+        For Each label As String In {"Nom propre", "<i>masculin pluriel</i>", "(Electronique)", "XVI siecle", "1 janvier 2000", "Paris: [pa.ʁi]", "Pronominal", _
+                                     "adjectifs demonstratifs", "articles partitifs", "pronoms personnels", "locutions phrases", "adjectif indefini"}
+            Assert.Contains(label, html)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub LinksBecomePelbenorLinksAndOtherNamespacesGo()
         Dim html As String = Parse("A [[Fruit]] of the [[Rosaceae|rose family]], see [[w:Pear|pear]].[[Category:Fruits]][[Image:x.jpg|thumb|An apple]]" & vbLf & "[[de:Apfel]]")
         Assert.Equal("A " & PelbenorTextUtils.BuildPelbenorLink("Fruit", "Fruit") & " of the " & PelbenorTextUtils.BuildPelbenorLink("rose family", "Rosaceae") & _
