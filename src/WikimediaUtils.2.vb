@@ -252,9 +252,6 @@ Partial Public Class WikimediaUtils
         '   {{SC}} and {{цитата}} sense expanded template
         '<----------------------------------------------->
 
-        '{{цитата|date, author name, remark, link}}
-        p_rusersText = Regex.Replace(p_rusersText, "{{цитата\|(.*?)}}", "<i>«$1»</i>", RegexOptions.Compiled)
-
         ' {{SC|auth=A|sec=Б|text=В|note=Г}}
 
         ' to
@@ -266,10 +263,13 @@ Partial Public Class WikimediaUtils
         'A, <i>B</i>, p. D.
 
         Dim _citationEvaluatorD As MatchEvaluator = New MatchEvaluator(AddressOf _citationEvaluator)
-        ' This runs after the simple цитата replacement above. It therefore only receives цитата
-        ' templates that the earlier replacement did not already turn into italics. Multiline
+        ' This runs before the simple цитата replacement below, so that replacement only receives
+        ' цитата templates the evaluator did not already turn into italics. Multiline
         ' changes only how ^ and $ behave, not whether the dot crosses line breaks.
         p_rusersText = Regex.Replace(p_rusersText, PelbenorTextUtils.BuildRecursiveMatchingRegex("{{", "}}", "цитата\|"), _citationEvaluatorD, RegexOptions.Multiline Or RegexOptions.Compiled)
+
+        '{{цитата|date, author name, remark, link}}
+        p_rusersText = Regex.Replace(p_rusersText, "{{цитата\|(.*?)}}", "<i>«$1»</i>", RegexOptions.Compiled)
 
         Return p_rusersText
     End Function

@@ -182,7 +182,7 @@ Partial Public Class WikimediaUtils
             Dim iter As Xml.XPath.XPathNodeIterator
             Do
                 ' Spaces become underscores as in wiki titles.
-                terms = "http://" + sourceLocale.LanguageCode + "." + _getProjectBaseURL(Project) + "/wiki/Special:Export/" + term.Trim().Replace(" ", "_").Replace("'", "%27")
+                terms = "http://" + sourceLocale.LanguageCode + "." + _getProjectBaseURL(Project) + "/wiki/Special:Export/" + term.Trim().Replace("%", "%25").Replace(" ", "_").Replace("'", "%27").Replace("?", "%3F").Replace("&", "%26").Replace("#", "%23")
                 res = PelbenorHTTPUtils.GetHTTPResponseObj(terms)
                 str = res.GetResponseStream()
                 Dim textReader As New Xml.XmlTextReader(str)
@@ -192,9 +192,12 @@ Partial Public Class WikimediaUtils
                 xtr = textReader
                 ' XPathDocument reads the whole stream, so the reader and response can close
                 ' before navigating.
-                doc = New Xml.XPath.XPathDocument(xtr)
-                xtr.Close()
-                res.Close()
+                Try
+                    doc = New Xml.XPath.XPathDocument(xtr)
+                Finally
+                    xtr.Close()
+                    res.Close()
+                End Try
                 nav = doc.CreateNavigator()
 
                 iter = nav.SelectDescendants("text", WikiMediaNS, False)

@@ -444,7 +444,7 @@ Partial Public Class WikimediaUtils
 
         'handle indented text
         out = Regex.Replace(out _
-            , "^:(.*)$" _
+            , "^:(?!;[0-9]+:|;:\*)(.*)$" _
             , "&nbsp;$1" _
             , RegexOptions.Multiline Or RegexOptions.Compiled _
         )
@@ -579,7 +579,7 @@ Partial Public Class WikimediaUtils
         'handle list items
         out = Regex.Replace(out _
             , "\[[0-9]+\]\s*(</li>)?$" _
-            , "" _
+            , "$1" _
             , RegexOptions.IgnoreCase Or RegexOptions.Multiline _
               Or RegexOptions.Compiled _
         )

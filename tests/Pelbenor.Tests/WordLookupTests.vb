@@ -134,6 +134,7 @@ Public Class WordLookupTests
                      ", see " & PelbenorTextUtils.BuildPelbenorLink("pear", "Pear") & ".", html)
         Assert.Contains("pelbenor://""80@0@111@0@109@0@109@0@101@0@""/'", Parse("[[Pomme|pomme]] [[Catégorie:Fruit]]", "fr"))
         Assert.DoesNotContain("Fruit", Parse("[[Pomme|pomme]] [[Catégorie:Fruit]]", "fr"))
+        Assert.DoesNotContain("श्रेणी", Parse("[[सेब]] [[श्रेणी:फल]]", "hi"))
         Assert.Equal("&rarr; " & PelbenorTextUtils.BuildPelbenorLink("Apple", "Apple"), Parse("#REDIRECT [[Apple]]"))
     End Sub
 
@@ -158,5 +159,10 @@ Public Class WordLookupTests
         Assert.Contains("Two", html)
         Assert.DoesNotContain("Three", html)
         Assert.EndsWith("<p class='footnote'><a href='http://en.wikipedia.org/wiki/New_York'>Click to read the full article</a></p>", html)
+    End Sub
+
+    <Fact>
+    Public Sub RussianQuotationsShowTheQuotedText()
+        Assert.Equal("<i>«Яблоко красное»</i>", Parse("{{цитата|Яблоко красное|автор=Пушкин|дата=1830}}", "ru"))
     End Sub
 End Class
