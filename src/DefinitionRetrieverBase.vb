@@ -39,7 +39,7 @@ Public MustInherit Class DefinitionRetrieverBase
     End Function
 
     ''' <summary>
-    ''' Lower case, as favorites are stored lower case: "youtuberetriever_en_fr".
+    ''' Lower case, as the favorites' ids are matched lower case: "youtuberetriever_en_fr".
     ''' </summary>
     Protected Overridable Function _getDefinitionId(ByVal sourceLocale As Utils.Locale, Optional ByVal targetLocale As Utils.Locale = Nothing) As String
         If targetLocale Is Nothing Then targetLocale = sourceLocale

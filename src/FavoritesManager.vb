@@ -172,11 +172,14 @@ Public Class FavoritesManager
 
         For i = 0 To slNames.Length - 1
             fLoad = New FavoriteDefinition()
-            fLoad.DefinitionID = rKey.OpenSubKey(slNames(i)).GetValue("DefinitionID", "")
-            fLoad.RetrieverID = rKey.OpenSubKey(slNames(i)).GetValue("RetrieverID", "")
-            fLoad.Position = rKey.OpenSubKey(slNames(i)).GetValue("Position", "")
+            Dim rFave As RegistryKey = rKey.OpenSubKey(slNames(i))
+            fLoad.DefinitionID = rFave.GetValue("DefinitionID", "")
+            fLoad.RetrieverID = rFave.GetValue("RetrieverID", "")
+            fLoad.Position = rFave.GetValue("Position", "")
+            rFave.Close()
             _collFavorites.Add(fLoad)
         Next
+        rKey.Close()
 
     End Sub
 
@@ -193,7 +196,9 @@ Public Class FavoritesManager
             rFave.SetValue("RetrieverID", _collFavorites(i).RetrieverID)
             rFave.SetValue("DefinitionID", _collFavorites(i).DefinitionID)
             rFave.SetValue("Position", _collFavorites(i).Position)
+            rFave.Close()
         Next
+        rKey.Close()
     End Sub
 
     ''' <summary>

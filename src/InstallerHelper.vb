@@ -66,10 +66,12 @@ Public Class InstallerHelper
         Dim bInstallHomePage As Boolean = Context.Parameters("InstallHomePage") = "1"
 
         ' SetValue stores a Boolean as the string "True" or "False".
-        _getPelbenorRegistry.CreateSubKey("Settings").SetValue("InstallToolbarIE", bInstallToolbarIE)
-        _getPelbenorRegistry.CreateSubKey("Settings").SetValue("InstallToolbarFF", bInstallToolbarFF)
-        _getPelbenorRegistry.CreateSubKey("Settings").SetValue("InstallSearch", bInstallSearch)
-        _getPelbenorRegistry.CreateSubKey("Settings").SetValue("InstallHomePage", bInstallHomePage)
+        Dim rSettings As RegistryKey = _getPelbenorRegistry.CreateSubKey("Settings")
+        rSettings.SetValue("InstallToolbarIE", bInstallToolbarIE)
+        rSettings.SetValue("InstallToolbarFF", bInstallToolbarFF)
+        rSettings.SetValue("InstallSearch", bInstallSearch)
+        rSettings.SetValue("InstallHomePage", bInstallHomePage)
+        rSettings.Close()
 
     End Sub
 
@@ -170,9 +172,10 @@ Public Class InstallerHelper
 
         For Each s In cols
 
-            ' Input languages that Utils cannot map to a locale are skipped.
+            ' Input languages that Utils cannot map to a locale, or whose language is added already, are
+            ' skipped.
             l = Utils.LocaleFromLanguageCode(s.Culture.TwoLetterISOLanguageName, True)
-            If l Is Nothing Then
+            If l Is Nothing OrElse Array.IndexOf(sLanguagesAdded.Split(","c), l.LanguageCode) >= 0 Then
                 Continue For
             End If
 

@@ -378,7 +378,7 @@ Partial Public Class Utils
         RetrievalManager.Instance().RetrieveAndDisplay(url)
     End Sub
     Public Shared Sub HandlePelbenorCmdProtocol(ByVal commandLine As String)
-        _handlePelbenorProtocolCommand(commandLine.ToLower().Substring("pelbenorcmd://".Length, commandLine.Length - "pelbenorcmd://".Length - 1))
+        _handlePelbenorProtocolCommand(commandLine.Substring("pelbenorcmd://".Length, commandLine.Length - "pelbenorcmd://".Length - 1))
     End Sub
 
     Private Shared Sub _handlePelbenorProtocolCommand(ByVal strCommand As String)
@@ -473,6 +473,8 @@ End Class
 Public Class PelbenorHTTPUtils
     Public Shared Function GetHTTPResponseXMLNavigator(ByVal sRequestURL As String, Optional bForce As Boolean = False) As System.Xml.XPath.XPathNavigator
         Dim webObj As System.Net.HttpWebResponse = GetHTTPResponseObj(sRequestURL)
+        ' A failed request, already logged, gives an empty document, in which the caller finds no results.
+        If webObj Is Nothing Then Return New XmlDocument().CreateNavigator()
         Dim receiveStream As System.IO.Stream = webObj.GetResponseStream()
         ' Setting XmlResolver to Nothing keeps the reader from fetching external DTDs or entities
         ' named in the response.
@@ -485,10 +487,11 @@ Public Class PelbenorHTTPUtils
         Catch ex As Xml.XmlException
             Utils.LogException(MethodBase.GetCurrentMethod().DeclaringType, MethodBase.GetCurrentMethod(), ex)
             Throw ex
+        Finally
+            reader.Close()
+            webObj.Close()
         End Try
 
-        reader.Close()
-        webObj.Close()
         Dim xmlDocNavigator As XPath.XPathNavigator = xmlDoc.CreateNavigator()
         Return xmlDocNavigator
     End Function

@@ -27,7 +27,8 @@ ByVal min As Int32, ByVal max As Int32) As Boolean
     Get
       ' The result is cached, and only an empty or unset value makes it read the registry again.
       If _WebRootPath Is Nothing OrElse _WebRootPath = "" Then
-        _WebRootPath = GetPelbenorRegistry.CreateSubKey("Settings").GetValue("RootPath")
+        ' Before the installer has stored one, the root is the program's folder.
+        _WebRootPath = GetPelbenorRegistry.CreateSubKey("Settings").GetValue("RootPath", My.Application.Info.DirectoryPath)
         ' Adds a separator only when one is missing. For example, "C:\App\" and "C:\App" both
         ' become "C:\App\Web".
         If _WebRootPath.EndsWith("\") Then
@@ -42,7 +43,10 @@ ByVal min As Int32, ByVal max As Int32) As Boolean
 
   Public Shared Function GetPelbenorRegistry() As Microsoft.Win32.RegistryKey
     ' CreateSubKey opens the key, or creates it if it is missing, and returns it writable.
-    Return Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software").CreateSubKey("WikitupClient")
+    Dim rSoftware As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software")
+    Dim rKey As Microsoft.Win32.RegistryKey = rSoftware.CreateSubKey("WikitupClient")
+    rSoftware.Close()
+    Return rKey
   End Function
   Public Shared ReadOnly Property GetSettings() As Settings
     Get

@@ -201,7 +201,8 @@ Public Class dlgSettings
         ' keep their previous values.
         If cbUseProxy.Checked Then
             Settings.Instance.ProxyAddress = tbProxyAddress.Text
-            Settings.Instance.ProxyPort = CInt(tbProxyPort.Text)
+            ' A port that is not a number leaves the stored port unchanged.
+            If IsNumeric(tbProxyPort.Text) Then Settings.Instance.ProxyPort = CInt(tbProxyPort.Text)
             If cbProxyRequiresPassword.Checked Then
                 Settings.Instance.ProxyUsername = tbProxyUserName.Text
                 Settings.Instance.ProxyPassword = tbProxyPassword.Text

@@ -2,7 +2,7 @@ Public Class FavoritesAndCommandsTests
     <Fact>
     Public Sub FavoritesAreAddedOnceRemovedAndKeptInTheRegistry()
         FreshRegistry()
-        Utils.HandlePelbenorCmdProtocol("pelbenorcmd://addfavorite|WikipediaTranslatedDefinitionRetriever_en|WikipediaTranslatedDefinitionRetriever_enWikipedia_en/")
+        Utils.HandlePelbenorCmdProtocol("pelbenorcmd://AddFavorite|wikipediatranslateddefinitionretriever_en|wikipediatranslateddefinitionretriever_enwikipedia_en/")
         Utils.HandlePelbenorCmdProtocol("pelbenorcmd://addfavorite|wikipediatranslateddefinitionretriever_en|wikipediatranslateddefinitionretriever_enwikipedia_en/")
         FavoritesManager.Instance.AddFavorite("internetcheckretriever_en", "internetcheckretriever_en_en")
         Assert.Equal(1, FavoritesManager.Instance.FavoritesCount)
@@ -18,6 +18,10 @@ Public Class FavoritesAndCommandsTests
         ResetSingleton(GetType(FavoritesManager))
         Assert.Equal(0, FavoritesManager.Instance.FavoritesCount)
         Assert.False(retriever.IsFavorite)
+
+        ' The ids keep their case.
+        Utils.HandlePelbenorCmdProtocol("pelbenorcmd://addfavorite|youtuberetriever_en|Apple_Pie/")
+        Assert.Equal("Apple_Pie", FavoritesManager.Instance.GetAllFavorites()(0).DefinitionID)
     End Sub
 
     <Fact>

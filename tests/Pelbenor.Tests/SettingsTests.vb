@@ -53,6 +53,7 @@ Public Class SettingsTests
         FreshRegistry()
         Dim previous As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentUICulture
         Threading.Thread.CurrentThread.CurrentUICulture = Globalization.CultureInfo.InvariantCulture
+        Settings.Instance.UseCoolirisWallPictures = True
         Try
             Using dlg As New dlgSettings()
                 dlg.Show()
@@ -61,6 +62,7 @@ Public Class SettingsTests
             End Using
             ResetSingleton(GetType(Settings))
             Assert.Equal("en", Settings.Instance.GUICulture.Name)
+            Assert.True(Settings.Instance.UseCoolirisWallPictures)
         Finally
             Threading.Thread.CurrentThread.CurrentUICulture = previous
         End Try
@@ -81,6 +83,13 @@ Public Class SettingsTests
         Assert.Equal(New Uri("http://127.0.0.1:3128/"), WebRequest.DefaultWebProxy.GetProxy(target))
         Assert.Equal("secret", WebRequest.DefaultWebProxy.Credentials.GetCredential(target, "Basic").Password)
         Assert.Equal(3128, WebRequest.Create(target).Proxy.GetProxy(target).Port)
+        ' OK with the port field emptied keeps the stored port.
+        Using dlg As New dlgSettings()
+            dlg.Show()
+            dlg.tbProxyPort.Text = ""
+            dlg.OK_Button.PerformClick()
+        End Using
+        Assert.Equal(3128, s.ProxyPort)
 
         s.UseProxy = False
         s.InvalidateProxy()

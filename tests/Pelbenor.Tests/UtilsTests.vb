@@ -21,4 +21,18 @@ Public Class UtilsTests
         Assert.Contains(">Big Apple</a>", link)
         Assert.Equal("plain", PelbenorTextUtils.PelbenorDecodeString("plain"))
     End Sub
+
+    <Fact>
+    Public Sub WebRootWithNoStoredRootPathIsInTheProgramsFolder()
+        FreshRegistry()
+        Dim cache As Reflection.FieldInfo = GetType(Utils).GetField("_WebRootPath", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        cache.SetValue(Nothing, "")
+        Assert.Equal(IO.Path.GetDirectoryName(GetType(Utils).Assembly.Location) & "\Web", Utils.WebRootPath)
+        cache.SetValue(Nothing, "")
+    End Sub
+
+    <Fact>
+    Public Sub FailedXmlRequestGivesADocumentWithNoResults()
+        Assert.Equal(0, PelbenorHTTPUtils.GetHTTPResponseXMLNavigator("http://127.0.0.1:1/tracks").Select("/tracks/track").Count)
+    End Sub
 End Class
