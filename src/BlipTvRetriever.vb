@@ -80,7 +80,7 @@ Public Class BlipTvRetriever
 
 
     Private Function _buildBlipTVRESTQuery(ByVal term As String) As String
-        Return "http://www.blip.tv/search/?skin=api&search=" & term
+        Return "http://www.blip.tv/search/?skin=api&search=" & Uri.EscapeDataString(term)
     End Function
 
     Private Function _buildBlipTVoEmbedURL(ByVal fileId As String)

@@ -9,7 +9,7 @@ Public Class GCideRetriever
     Private Shared Function _getXpathDoc() As XPathDocument
         If (_XPathDoc Is Nothing) Then
             _XPathDoc = New XPathDocument( _
-            "C:\Documents and Settings\DevUser\My Documents\Visual Studio 2005\projects\pelbenor_svn\Static Dictionaries\GCide\gcide_xml\xml_files\gcide.xml")
+            CStr(Utils.WebRootPath) & "\gcide.xml")
         End If
         Return _XPathDoc
     End Function
@@ -45,7 +45,7 @@ Public Class GCideRetriever
             paragraphNodes.MoveNext()
             definition &= paragraphNodes.Current.InnerXml
             While (True)
-                paragraphNodes.Current.MoveToNext()
+                If Not paragraphNodes.Current.MoveToNext() Then Exit While
                 If (paragraphNodes.Current.InnerXml.StartsWith("<hw>")) Then
                     Exit While
                 End If

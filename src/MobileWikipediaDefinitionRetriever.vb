@@ -40,7 +40,7 @@ Public Class MobileWikipediaDefinitionRetriever
                 Dim retMessage As String
                 Utils.Log("in MobileWikipedia.GetDefinitions, term = " & params.term)
                 Dim uri As String = "http://" & _targetLocale.LanguageCode & _
-                ".mobile.wikipedia.org/transcode.php?go=" & Trim(params.term.ToLower.Trim)
+                ".mobile.wikipedia.org/transcode.php?go=" & FormatWikiTerm(Trim(params.term.ToLower.Trim))
 
                 request = DirectCast(HttpWebRequest.Create(uri), HttpWebRequest)
                 request.Method = "GET"
@@ -51,6 +51,8 @@ Public Class MobileWikipediaDefinitionRetriever
                 Dim stream As Stream = response.GetResponseStream()
                 Dim reader As TextReader = New StreamReader(stream)
                 Dim resp As String = reader.ReadToEnd
+                reader.Close()
+                response.Close()
                 Utils.Log("Got result: " & resp)
 
                 'following redirect
@@ -65,6 +67,7 @@ Public Class MobileWikipediaDefinitionRetriever
 
 
                 Dim definition As String = ParseWPDefinition(resp, params.term, results)
+                _callback.Invoke(definition, "", False, params.workerID, False)
 
                 Return results
             Catch ex As Exception
@@ -100,7 +103,7 @@ Public Class MobileWikipediaDefinitionRetriever
         Dim decorator As MatchEvaluator = AddressOf WPLinksEvaluator
         definition = Regex.Replace(definition, "<a href=""[/]?transcode.php\?go=(.*?)&amp;PHPSESSID=[^""]*?"">(.*?)</a>", decorator, RegexOptions.Singleline)
 
-        definition = "<div class='definition'><img src='" & FlagHTMLByLocale(_targetLocale, True) & " Mobile Wikipedia in " & _targetLocale.LanguageInNative & "<br/>" & definition
+        definition = "<div class='definition'>" & FlagHTMLByLocale(_targetLocale, True) & " Mobile Wikipedia in " & _targetLocale.LanguageInNative & "<br/>" & definition
         definition &= "<p class='footnote'><a targetblankdisabledhref='http://" & _targetLocale.LanguageCode & ".wikipedia.org/wiki/" & FormatWikiTerm(term) & "'>Click to read the full article</a>"
         definition &= "<p class='footnote'>Wikipedia material. See <a targetblankdisabledhref='http://" & _targetLocale.LanguageCode & ".wikipedia.org/wiki/Wikipedia:Text_of_the_GNU_Free_Documentation_License'>GNU Free Documentation License</a>"
         definition &= "</div>"
@@ -127,12 +130,12 @@ Public Class MobileWikipediaDefinitionRetriever
 
     Private Function WPLinksEvaluator(ByVal m As Match) As String
         Dim quotedTerm As String
-        Dim term As String = m.Groups(2).ToString
+        Dim term As String = m.Groups(1).ToString
         term = Regex.Replace(term, "&amp;mode=.*", "")
         quotedTerm = FormatWikiTerm(term)
 
 
-        Dim b As String = "<a href='pelbenor://""" & quotedTerm & """/' alt='Look up " & HttpUtility.HtmlEncode(HttpUtility.HtmlDecode(term)) & "'>" & term & "</a>"
+        Dim b As String = "<a href='pelbenor://""" & quotedTerm & """/' alt='Look up " & HttpUtility.HtmlEncode(HttpUtility.HtmlDecode(term)) & "'>" & m.Groups(2).ToString & "</a>"
         Return b
     End Function
     Private Function FormatWikiTerm(ByVal s As String) As String

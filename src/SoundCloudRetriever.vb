@@ -23,7 +23,7 @@ Public Class SoundCloudRetriever
         defn = ""
 
         _continueOrWait(params.workerID, _getDefinitionId(_sourceLocale, _sourceLocale))
-        Dim url = "http://api.soundcloud.com/tracks?filter=streamable&consumer_key=YOUR_SOUNDCLOUD_CONSUMER_KEY&q=""" & term & """"
+        Dim url = "http://api.soundcloud.com/tracks?filter=streamable&consumer_key=YOUR_SOUNDCLOUD_CONSUMER_KEY&q=""" & Uri.EscapeDataString(term) & """"
         Dim navigator As XPathNavigator = PelbenorHTTPUtils.GetHTTPResponseXMLNavigator(url, False)
 
         Dim nodes As XPathNodeIterator = navigator.Select("/tracks/track")

@@ -57,9 +57,12 @@ Public Class VeohRetriever
         responseStream = resp.GetResponseStream()
         xmlReader = New XmlTextReader(responseStream)
         xmlReader.XmlResolver = Nothing
-        xpathDocumentResults = New XPathDocument(xmlReader)
-        xmlReader.Close()
-        resp.Close()
+        Try
+            xpathDocumentResults = New XPathDocument(xmlReader)
+        Finally
+            xmlReader.Close()
+            resp.Close()
+        End Try
         xpathNavigatorResults2 = xpathDocumentResults.CreateNavigator()
 
         ' Run the query
@@ -94,7 +97,7 @@ Public Class VeohRetriever
 
 
     Private Function _buildVeohRESTQuery(ByVal term As String) As String
-        Return "http://www.veoh.com/rest/v2/execute.xml?method=veoh.search.video&userQuery=" & term & "&apiKey=" & VEOH_API_KEY & "&maxResults=5"
+        Return "http://www.veoh.com/rest/v2/execute.xml?method=veoh.search.video&userQuery=" & Uri.EscapeDataString(term) & "&apiKey=" & VEOH_API_KEY & "&maxResults=5"
     End Function
 #End Region 'Public interface
 

@@ -59,9 +59,12 @@ Public Class VimeoRetriever
         responseStream = resp.GetResponseStream()
         xmlReader = New XmlTextReader(responseStream)
         xmlReader.XmlResolver = Nothing
-        xpathDocumentResults = New XPathDocument(xmlReader)
-        xmlReader.Close()
-        resp.Close()
+        Try
+            xpathDocumentResults = New XPathDocument(xmlReader)
+        Finally
+            xmlReader.Close()
+            resp.Close()
+        End Try
         xpathNavigatorResults2 = xpathDocumentResults.CreateNavigator()
 
         ' Run the query
@@ -119,7 +122,7 @@ Public Class VimeoRetriever
         Next i
         myCryptedString = myResultString.ToString()
 
-        Dim RESTURL As String = "http://vimeo.com/api/rest?api_key=" & VIMEO_API_KEY & "&method=vimeo.videos.search&query=" & term & "&per_page=5" & "&api_sig=" & myCryptedString
+        Dim RESTURL As String = "http://vimeo.com/api/rest?api_key=" & VIMEO_API_KEY & "&method=vimeo.videos.search&query=" & Uri.EscapeDataString(term) & "&per_page=5" & "&api_sig=" & myCryptedString
         Return RESTURL
 
     End Function

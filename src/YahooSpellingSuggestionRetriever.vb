@@ -19,7 +19,7 @@ Public Class YahooSpellingSuggestionRetriever
         Dim definition As String = ""
         Dim sourceLocale As Locale = LocaleFromLanguageCode("en", False)
 
-        Dim url As String = URL_TEMPLATE.Replace("$TERM$", params.term)
+        Dim url As String = URL_TEMPLATE.Replace("$TERM$", Uri.EscapeDataString(params.term))
         Dim response As String = PelbenorHTTPUtils.GetHTTPResponseString(url)
 
         Dim matches As MatchCollection = Regex.Matches(response, "<Result>(.*?)</Result>")

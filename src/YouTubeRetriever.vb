@@ -56,7 +56,7 @@ Public Class YouTubeRetriever
             def = def.Replace("OBJECT_WIDTH", "100%")
             def = def.Replace("OBJECT_HEIGHT", "110%")
             def = _decorateDefinition(term, def, _sourceLocale, _sourceLocale, "", True)
-            _callback(def, _getDefinitionId(_sourceLocale, _sourceLocale), False, params.workerID, True)
+            _callback(def, _getDefinitionId(_sourceLocale, _sourceLocale), True, params.workerID, True)
         Else
             Dim tubeEntry As YouTubeBaseEntry
             Dim feed As YouTubeFeed

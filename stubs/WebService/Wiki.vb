@@ -1,5 +1,6 @@
 ' Stand-in for Wikipedia/Wiktionary/Wikiquote Special:Export (data/wiki/<project>/<lang>/<Title>.txt holds
-' the wikitext) and for the Yahoo spelling suggestion service (nearest word of those files).
+' the wikitext), for mobile Wikipedia's pages (from the same files) and for the Yahoo spelling suggestion
+' service (nearest word of those files).
 Imports <xmlns="http://www.mediawiki.org/xml/export-0.4/">
 Imports System.IO
 Imports System.Text.RegularExpressions
@@ -12,6 +13,22 @@ Partial Module Program
         Return Xml(<mediawiki version="0.4" xml:lang=<%= lang %>>
                        <%= If(ok, <page><title><%= title.Replace("_", " ") %></title><revision><text xml:space="preserve"><%= File.ReadAllText(f) %></text></revision></page>, Nothing) %>
                    </mediawiki>)
+    End Function
+
+    ' Mobile Wikipedia's transcode.php?go=<title>: a redirect as its wikitext; an article as a page holding,
+    ' between two "----------<br/>" rules, its first paragraph with the links as transcode.php links.
+    Function MobileTranscode(lang As String, go As String) As Reply
+        Dim title = go.Trim().Replace(" ", "_")
+        If title <> "" Then title = Char.ToUpperInvariant(title(0)) & title.Substring(1)
+        Dim f = Path.Combine(DataDir, "wiki", "wikipedia", lang, title & ".txt")
+        If title = "" OrElse title.Contains("..") OrElse title.IndexOfAny(Path.GetInvalidFileNameChars()) >= 0 OrElse Not File.Exists(f) Then Return Text("<html><body>No such article.</body></html>", "text/html; charset=utf-8")
+        Dim wt = File.ReadAllText(f)
+        If wt.StartsWith("#REDIRECT", StringComparison.OrdinalIgnoreCase) Then Return Text(wt)
+        Dim para = If(wt.Split(ControlChars.Lf).FirstOrDefault(Function(l) Regex.IsMatch(l, "^[^{|}=*\[\s]")), "")
+        para = Regex.Replace(para, "\{\{[^{}]*\}\}", "").Replace("&", "&amp;").Replace("<", "&lt;")
+        para = Regex.Replace(Regex.Replace(para, "'''(.*?)'''", "<b>$1</b>"), "''(.*?)''", "<i>$1</i>")
+        para = Regex.Replace(para, "\[\[([^\]|]*)\|?([^\]]*)\]\]", Function(l) "<a href=""transcode.php?go=" & Uri.EscapeDataString(l.Groups(1).Value.Replace(" ", "_")) & "&amp;PHPSESSID=s1"">" & If(l.Groups(2).Value = "", l.Groups(1).Value, l.Groups(2).Value) & "</a>")
+        Return Text("<html><body>Wikipedia<hr />" & vbLf & "----------<br/>" & vbLf & para & vbLf & "----------<br/>" & vbLf & "Home</body></html>", "text/html; charset=utf-8")
     End Function
 
     Function Spelling(q As String) As Reply
