@@ -29,7 +29,7 @@ Public Class PicasaRetriever
         If (Settings.Instance.UseCoolirisWallPictures) Then
             Dim embedCode As String = COOLIRIS_EMBED_TEMPLATE.Replace("$TERM$", Uri.EscapeDataString(term))
             embedCode = _decorateDefinition(term, embedCode, _sourceLocale, _sourceLocale, "", True)
-            _callback(embedCode, _getDefinitionId(_sourceLocale, _sourceLocale), False, params.workerID, True)
+            _callback(embedCode, _getDefinitionId(_sourceLocale, _sourceLocale), True, params.workerID, True)
         Else
             Dim myQuery As New PhotoQuery("http://picasaweb.google.com/data/feed/api/all")
             myQuery.Query = term
