@@ -116,18 +116,20 @@ Public Class PopupTests
         rm.EvtContinueRetrieval.Set()
         Dim got As New Collections.Concurrent.BlockingCollection(Of String)
         Dim retriever As New InviteAFriendRetriever()
+        Dim results As New List(Of String)
         For Each n As Integer In {1, 100}
             Utils.GetPelbenorRegistry().CreateSubKey("Settings").SetValue("TotalNumQueries", n)
             retriever.AsyncGetDefinition("apple", rm.CurrentWorkerId, Function(d As String, id As String, more As Boolean, w As Integer, full As Boolean)
                                                                           got.Add(d & "|" & more)
                                                                           Return ""
                                                                       End Function)
+            Dim result As String = Nothing
+            Assert.True(got.TryTake(result, 5000))
+            results.Add(result)
         Next
-        Dim first As String = Nothing, hundredth As String = Nothing
-        Assert.True(got.TryTake(first, 5000) AndAlso got.TryTake(hundredth, 5000))
-        Assert.Equal("|False", first)
-        Assert.Contains("invitebox.js", hundredth)
-        Assert.DoesNotContain("alert(", hundredth)
+        Assert.Equal("|False", results(0))
+        Assert.Contains("invitebox.js", results(1))
+        Assert.DoesNotContain("alert(", results(1))
     End Sub
 
     <Fact>
