@@ -246,7 +246,7 @@ Partial Public Class HookForm
 
     Private Sub StartMonitoring()
         _wMonitor = New WMonitorXLib.WMonitorXClass
-        AddHandler _wMonitor.WEvent, AddressOf m_monitor_WEvent
+        AddHandler _wMonitor.WEvent, AddressOf _wMonitor_WEvent
         _wMonitor.Start()
         ActivateHooks(True)
     End Sub
@@ -270,7 +270,7 @@ Partial Public Class HookForm
         End If
     End Sub
 
-    Private Sub m_monitor_WEvent(ByVal hwnd As Integer, ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer)
+    Private Sub _wMonitor_WEvent(ByVal hwnd As Integer, ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer)
         'dummy event from the WMonitor library. the old mono or EqMonitor library were j(::) with OS security and killed single finger gesture and intercept hooks in Windows Vista
 
         'we basically hijack the WMonitor events.

@@ -39,35 +39,35 @@ Public Class InviteAFriendManager
     End Function
 
 
-    Public Sub ResizeFormIfNeeded(ByVal _f As PelbenorForm)
+    Public Sub ResizeFormIfNeeded(ByVal form As PelbenorForm)
 
-        If _isInviteActive And _f.Height < MINIMUM_HEIGHT_FOR_INVITEFRIENDS Then
+        If _isInviteActive And form.Height < MINIMUM_HEIGHT_FOR_INVITEFRIENDS Then
 
-            _originalFormHeight = _f.Height
+            _originalFormHeight = form.Height
 
             ' Move the form up if necessary
-            If _f.Top + MINIMUM_HEIGHT_FOR_INVITEFRIENDS > Screen.PrimaryScreen.WorkingArea.Size.Height - 20 Then
-                _f.Top = Screen.PrimaryScreen.WorkingArea.Size.Height - 20 - MINIMUM_HEIGHT_FOR_INVITEFRIENDS
+            If form.Top + MINIMUM_HEIGHT_FOR_INVITEFRIENDS > Screen.PrimaryScreen.WorkingArea.Size.Height - 20 Then
+                form.Top = Screen.PrimaryScreen.WorkingArea.Size.Height - 20 - MINIMUM_HEIGHT_FOR_INVITEFRIENDS
             End If
 
             ' Animate the resizing
-            For i As Integer = _f.Height To MINIMUM_HEIGHT_FOR_INVITEFRIENDS Step 20
-                _f.Height = i
-                _f.PelbenorForm_Resize(Nothing, Nothing)
+            For i As Integer = form.Height To MINIMUM_HEIGHT_FOR_INVITEFRIENDS Step 20
+                form.Height = i
+                form.PelbenorForm_Resize(Nothing, Nothing)
                 Application.DoEvents()
             Next
-            _f.Height = MINIMUM_HEIGHT_FOR_INVITEFRIENDS
-            _f.PelbenorForm_Resize(Nothing, Nothing)
+            form.Height = MINIMUM_HEIGHT_FOR_INVITEFRIENDS
+            form.PelbenorForm_Resize(Nothing, Nothing)
         Else
             ' Recorded even without resizing, so a later restore keeps the current height.
-            _originalFormHeight = _f.Height
+            _originalFormHeight = form.Height
 
         End If
     End Sub
 
-    Public Sub ReturnOriginalFormSizeIfNeeded(ByVal _f As PelbenorForm)
-        _f.Height = _originalFormHeight
-        _f.PelbenorForm_Resize(Nothing, Nothing)
+    Public Sub ReturnOriginalFormSizeIfNeeded(ByVal form As PelbenorForm)
+        form.Height = _originalFormHeight
+        form.PelbenorForm_Resize(Nothing, Nothing)
     End Sub
 
     Private Sub _initializeConditions()

@@ -75,7 +75,7 @@ Public Class MainForm
 
     Private Sub MainForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
     End Sub
-    Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub MainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Utils.Log("----------------- Starting Pelbenor ---------------------------")
 
 
@@ -297,9 +297,9 @@ Public Class MainForm
 
     End Sub
 
-    Private Sub NotifyIcon1_BalloonTipClicked(ByVal sender As Object, ByVal e As System.EventArgs) Handles TaskbarNotificationIcon.BalloonTipClicked
+    Private Sub TaskbarNotificationIcon_BalloonTipClicked(ByVal sender As Object, ByVal e As System.EventArgs) Handles TaskbarNotificationIcon.BalloonTipClicked
         If TaskbarNotificationIcon.BalloonTipTitle = Utils.GetResourceManager.GetString("lblUpgradeOfferTitle.Text") Then
-            Process.Start(My.Computer.FileSystem.SpecialDirectories.Temp & "\PelbenorSetup.msi")
+            Process.Start(My.Computer.FileSystem.SpecialDirectories.Temp & "\" & UPGRADE_INSTALLER_FILENAME)
             EndPelbenor()
 
             UpgradeCheckTimer.Stop()
@@ -309,14 +309,14 @@ Public Class MainForm
 
     Private Sub _performUpgrade(ByVal sUpgradeURL As String)
         Try
-            Dim wrequest As System.Net.WebClient = New System.Net.WebClient()
+            Dim webClient As System.Net.WebClient = New System.Net.WebClient()
 
             Dim remoteUri As Uri
             remoteUri = New Uri(sUpgradeURL)
 
-            AddHandler wrequest.DownloadFileCompleted, AddressOf _upgradeDownloadFileCompleted
+            AddHandler webClient.DownloadFileCompleted, AddressOf _upgradeDownloadFileCompleted
 
-            wrequest.DownloadFileAsync(remoteUri, My.Computer.FileSystem.SpecialDirectories.Temp & "\PelbenorSetup.msi")
+            webClient.DownloadFileAsync(remoteUri, My.Computer.FileSystem.SpecialDirectories.Temp & "\" & UPGRADE_INSTALLER_FILENAME)
         Catch ex As Exception
             Utils.LogException(Me.GetType, System.Reflection.MethodBase.GetCurrentMethod, ex, True)
         End Try
@@ -336,17 +336,17 @@ Public Class MainForm
     End Sub
 
 
-    Private Sub NotifyIcon1_BalloonTipClosed(ByVal sender As Object, ByVal e As System.EventArgs) Handles TaskbarNotificationIcon.BalloonTipClosed
+    Private Sub TaskbarNotificationIcon_BalloonTipClosed(ByVal sender As Object, ByVal e As System.EventArgs) Handles TaskbarNotificationIcon.BalloonTipClosed
         If TaskbarNotificationIcon.BalloonTipTitle = Utils.GetResourceManager.GetString("lblUpgradeOfferTitle.Text") Then
             UpgradeCheckTimer.Stop()
         End If
     End Sub
 
 
-    Private Sub NotifyIcon1_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TaskbarNotificationIcon.MouseClick
+    Private Sub TaskbarNotificationIcon_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TaskbarNotificationIcon.MouseClick
     End Sub
 
-    Private Sub NotifyIcon1_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TaskbarNotificationIcon.MouseDoubleClick
+    Private Sub TaskbarNotificationIcon_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TaskbarNotificationIcon.MouseDoubleClick
         OpenToolStripMenuItem_Click(sender, e)
     End Sub
 

@@ -145,7 +145,7 @@ Public NotInheritable Class PelbenorForm
 		If Not Visible AndAlso _frmMain IsNot Nothing Then PelbenorForm_Deactivate(sender, e)
 	End Sub
 
-	' Under X11 a maximize or restore arrives after Minimize_Maximize has laid the controls out.
+	' Under X11 a maximize or restore arrives after Maximize_Restore has laid the controls out.
 	Private Sub PelbenorForm_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.SizeChanged
 		If _currentGUIMode = PelbenorGuiMode.Full AndAlso _collTabLabels IsNot Nothing Then PelbenorForm_Resize(sender, e)
 	End Sub
@@ -213,8 +213,8 @@ Public NotInheritable Class PelbenorForm
 	Friend Sub ApplyGUILanguage()
 		Threading.Thread.CurrentThread.CurrentUICulture = Pelbenor.Settings.Instance.GUICulture
 
-		Dim _resources As New System.ComponentModel.ComponentResourceManager(GetType(PelbenorForm))
-		_resources.ApplyResources(Me, Me.Name, System.Threading.Thread.CurrentThread.CurrentUICulture)
+		Dim resources As New System.ComponentModel.ComponentResourceManager(GetType(PelbenorForm))
+		resources.ApplyResources(Me, Me.Name, System.Threading.Thread.CurrentThread.CurrentUICulture)
 		_setLocalizedTexts()
 		PelbenorForm_Resize(Nothing, Nothing)
 	End Sub
@@ -230,19 +230,19 @@ Public NotInheritable Class PelbenorForm
 		lblTabPictures.Text = GetResourceManager.GetString("lblImages.Text").ToUpper
 		lblTabSounds.Text = GetResourceManager.GetString("lblSounds.Text").ToUpper
 
-		Dim tabStartPageHotkeyHandlerRes As New System.ComponentModel.ComponentResourceManager(GetType(MainForm))
-		tabStartPageHotkeyHandlerRes.ApplyResources(lblExplanation, "lblExplanation")
-		Dim capURL As String = ""
+		Dim mainFormResources As New System.ComponentModel.ComponentResourceManager(GetType(MainForm))
+		mainFormResources.ApplyResources(lblExplanation, "lblExplanation")
+		Dim hotkeyName As String = ""
 		Select Case Settings.Instance.CaptureHotKey
 			Case Keys.Menu
-				capURL = GetResourceManager.GetString("lblHotkeyAlt.Text")
+				hotkeyName = GetResourceManager.GetString("lblHotkeyAlt.Text")
 			Case Keys.ControlKey
-				capURL = GetResourceManager.GetString("lblHotkeyControl.Text")
+				hotkeyName = GetResourceManager.GetString("lblHotkeyControl.Text")
 			Case Keys.ShiftKey
-				capURL = GetResourceManager.GetString("lblHotkeyShift.Text")
+				hotkeyName = GetResourceManager.GetString("lblHotkeyShift.Text")
 		End Select
 		lblExplanation.Text = GetResourceManager.GetString("lblExplanationTip.Text")
-		lblExplanation.Text = String.Format(lblExplanation.Text, capURL)
+		lblExplanation.Text = String.Format(lblExplanation.Text, hotkeyName)
 
 	End Sub
 
@@ -412,13 +412,13 @@ Public NotInheritable Class PelbenorForm
 			' 675 its Left is 506 and its width becomes 168.
 			_collTabLabels.Item(4).Width = Me.Width - _collTabLabels.Item(4).Left - 1
 
-			Dim setBaseTop As Integer = 100
-			pbTopBrowserShade.Top = setBaseTop
+			Dim baseTop As Integer = 100
+			pbTopBrowserShade.Top = baseTop
 			pbTopBrowserShade.Width = Me.Width - 2 - 16
 			Browser.Left = 1
-			Browser.Top = setBaseTop + 1
+			Browser.Top = baseTop + 1
 			' The browser ends 25 pixels above the bottom, leaving room for the footer row.
-			Browser.Height = Me.Height - (setBaseTop + 26)
+			Browser.Height = Me.Height - (baseTop + 26)
 			Browser.Width = Me.Width - 2
 
 			lblExplanation.Top = Me.Height - 15
@@ -520,11 +520,11 @@ Public NotInheritable Class PelbenorForm
 		PelbenorForm_MouseMove(sender, e)
 	End Sub
 
-	Private Sub PictureBox2_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbLogoBackground.MouseDown
+	Private Sub pbLogoBackground_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbLogoBackground.MouseDown
 		PelbenorForm_MouseDown(sender, e)
 	End Sub
 
-	Private Sub PictureBox2_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbLogoBackground.MouseMove
+	Private Sub pbLogoBackground_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbLogoBackground.MouseMove
 		PelbenorForm_MouseMove(sender, e)
 	End Sub
 
@@ -536,11 +536,11 @@ Public NotInheritable Class PelbenorForm
 		PelbenorForm_MouseMove(sender, e)
 	End Sub
 
-	Private Sub PictureBox4_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbLookItUpBabyLogo.MouseDown
+	Private Sub pbLookItUpBabyLogo_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbLookItUpBabyLogo.MouseDown
 		PelbenorForm_MouseDown(sender, e)
 	End Sub
 
-	Private Sub PictureBox4_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbLookItUpBabyLogo.MouseMove
+	Private Sub pbLookItUpBabyLogo_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbLookItUpBabyLogo.MouseMove
 		PelbenorForm_MouseMove(sender, e)
 	End Sub
 
@@ -706,7 +706,7 @@ Public NotInheritable Class PelbenorForm
 	''' Double-clicking the logo or background toggles maximize just like the maximize and restore
 	''' buttons.
 	''' </summary>
-	Private Sub Minimize_Maximize(ByVal sender As Object, ByVal e As System.EventArgs) Handles pbLookItUpBabyLogo.DoubleClick, pbMaximizeButton.Click, pbLogoBackground.DoubleClick, pbRestoreButton.Click
+	Private Sub Maximize_Restore(ByVal sender As Object, ByVal e As System.EventArgs) Handles pbLookItUpBabyLogo.DoubleClick, pbMaximizeButton.Click, pbLogoBackground.DoubleClick, pbRestoreButton.Click
 		If Me.WindowState = FormWindowState.Maximized Then
 			Me.WindowState = FormWindowState.Normal
 			pbRestoreButton.Visible = False
@@ -778,7 +778,6 @@ Public NotInheritable Class PelbenorForm
 	''' </summary>
 	Private Sub _toggleFullModeControlsVisibility()
 		Dim visibleOrNotControls As Boolean = _currentGUIMode = PelbenorGuiMode.Full
-		Dim exactOppositeVisibilityForFBTwitter As Boolean = Not visibleOrNotControls
 
 		pbLogoBackground.Visible = visibleOrNotControls
 		pbLookItUpBabyLogo.Visible = visibleOrNotControls
@@ -849,11 +848,11 @@ Public NotInheritable Class PelbenorForm
 	Private Sub tabLabel_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles lblTabWords.Paint, lblTabVideo.Paint, lblTabPictures.Paint, lblTabSounds.Paint
 		e.Graphics.DrawImage(sender.Image, 0, 0, sender.Width + 20, sender.Height)
 		Dim sizeOfText As SizeF = e.Graphics.MeasureString(sender.Text, sender.Font)
-		Dim iTextColor As Brush = Brushes.WhiteSmoke
+		Dim textBrush As Brush = Brushes.WhiteSmoke
 		If sender.tag = _activeTabLabel.Tag Then
-			iTextColor = Brushes.Gray
+			textBrush = Brushes.Gray
 		End If
-		e.Graphics.DrawString(sender.Text, sender.Font, iTextColor, (lblTabWords.Width - sizeOfText.Width) / 2, (lblTabWords.Height - sizeOfText.Height) / 2)
+		e.Graphics.DrawString(sender.Text, sender.Font, textBrush, (lblTabWords.Width - sizeOfText.Width) / 2, (lblTabWords.Height - sizeOfText.Height) / 2)
 	End Sub
 
 	Private Sub tabLabel_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblTabWords.MouseDown, lblTabVideo.MouseDown, lblTabPictures.MouseDown, lblTabSounds.MouseDown
@@ -952,13 +951,13 @@ Public NotInheritable Class PelbenorForm
 	''' enter and image 8 on leave.
 	''' </summary>
 	Private Sub pbMenuButton_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles pbMenuButton.MouseEnter, pbMinimizeButton.MouseEnter, pbMaximizeButton.MouseEnter, pbCloseButton.MouseEnter, pbRestoreButton.MouseEnter
-		Dim pbExtended As PictureBox = sender
-		pbExtended.Image = imgListTopButtons.Images.Item(CInt(pbExtended.Tag))
+		Dim topButton As PictureBox = sender
+		topButton.Image = imgListTopButtons.Images.Item(CInt(topButton.Tag))
 	End Sub
 
 	Private Sub pbMenuButton_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles pbMenuButton.MouseLeave, pbMinimizeButton.MouseLeave, pbMaximizeButton.MouseLeave, pbCloseButton.MouseLeave, pbRestoreButton.MouseLeave
-		Dim pbExtended As PictureBox = sender
-		pbExtended.Image = imgListTopButtons.Images.Item(CInt(pbExtended.Tag - 1))
+		Dim topButton As PictureBox = sender
+		topButton.Image = imgListTopButtons.Images.Item(CInt(topButton.Tag - 1))
 	End Sub
 #End Region
 
