@@ -6,7 +6,7 @@ Public Class EmptyRetrieversListmessageRetriever
         Dim defn As String = ""
 
         Dim results As New Collection
-        defn = GetResourceManager.GetString("lblEmptyRetrieversListMessage.Text").ToString
+        defn = GetResourceManager.GetString("lblEmptyRetrieversListMessage.Text")
         defn = _decorateDefinition("", defn, LocaleFromLanguageCode("en", False), LocaleFromLanguageCode("en", False))
         _callback.Invoke(defn, _getDefinitionId(_sourceLocale), False, params.workerID, False)
         Return results

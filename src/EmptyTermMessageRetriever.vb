@@ -6,7 +6,7 @@ Public Class EmptyTermMessageRetriever
         Dim defn As String = ""
 
         Dim results As New Collection
-        defn = GetResourceManager.GetString("lblEmptyTermMessage.Text").ToString
+        defn = GetResourceManager.GetString("lblEmptyTermMessage.Text")
         defn = _decorateDefinition("", defn, LocaleFromLanguageCode("en", False), LocaleFromLanguageCode("en", False))
         _callback.Invoke(defn, _getDefinitionId(_sourceLocale), False, params.workerID, False)
         Return results

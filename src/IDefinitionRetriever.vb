@@ -5,7 +5,7 @@ Public Interface IDefinitionRetriever
     ''' results are delivered piecewise, and hasMore tells the receiver whether further calls
     ''' follow.
     ''' </summary>
-    Delegate Function ProgressCallback(ByVal results As String, ByVal retrieverId As String, ByVal hasMore As Boolean, ByVal workerId As Integer, ByVal ShowFull As Boolean) As String
+    Delegate Function ProgressCallback(ByVal results As String, ByVal definitionId As String, ByVal hasMore As Boolean, ByVal workerId As Integer, ByVal ShowFull As Boolean) As String
 End Interface
 
 ''' <summary>

@@ -7,7 +7,7 @@ Public Class InternetCheckRetriever
 
         Dim results As New Collection
         If Not PelbenorHTTPUtils.InternetAvailable Then
-            defn = GetResourceManager.GetString("lblInternetNotFound.Text").ToString
+            defn = GetResourceManager.GetString("lblInternetNotFound.Text")
             defn = _decorateDefinition("", defn, LocaleFromLanguageCode("en", False), LocaleFromLanguageCode("en", False))
         End If
         results.Add(defn)

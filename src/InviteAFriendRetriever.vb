@@ -8,7 +8,7 @@ Public Class InviteAFriendRetriever
     End Sub
 
     Protected Overrides Function _getDefinitionHeader(ByVal sourceLocale As Locale, ByVal targetLocale As Locale, ByVal term As String, ByVal divId As String) As String
-        Return "<b>" & GetResourceManager.GetString("lblServiceMessage.Text").ToString & "</b>"
+        Return "<b>" & GetResourceManager.GetString("lblServiceMessage.Text") & "</b>"
     End Function
 
 

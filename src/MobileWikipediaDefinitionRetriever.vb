@@ -135,8 +135,7 @@ Public Class MobileWikipediaDefinitionRetriever
         quotedTerm = FormatWikiTerm(term)
 
 
-        Dim b As String = "<a href='pelbenor://""" & quotedTerm & """/' alt='Look up " & HttpUtility.HtmlEncode(HttpUtility.HtmlDecode(term)) & "'>" & m.Groups(2).ToString & "</a>"
-        Return b
+        Return "<a href='pelbenor://""" & quotedTerm & """/' alt='Look up " & HttpUtility.HtmlEncode(HttpUtility.HtmlDecode(term)) & "'>" & m.Groups(2).ToString & "</a>"
     End Function
     Private Function FormatWikiTerm(ByVal s As String) As String
         Return HttpUtility.UrlEncode(s)

@@ -293,7 +293,6 @@ Public Class RetrievalManager
 
             Catch Ex As Exception
                 LogException(Me.GetType, MethodInfo.GetCurrentMethod, Ex, True)
-            Finally
             End Try
             Return ""
         End SyncLock
@@ -425,8 +424,7 @@ Public Class RetrievalManager
     End Function
 
     Private Function _chooseRetrieversByContentType() As List(Of DefinitionRetrieverBase)
-        Dim retList As New List(Of DefinitionRetrieverBase)(RetrieversManager.Instance().GetRetrieversByType(_getActiveSearchType))
-        Return retList
+        Return New List(Of DefinitionRetrieverBase)(RetrieversManager.Instance().GetRetrieversByType(_getActiveSearchType))
     End Function
 
 #Region "Asynchronous results retrieval handlers"
@@ -434,7 +432,7 @@ Public Class RetrievalManager
         Log("in worker_RunWorkerCompleted")
     End Sub
 
-    Private Sub worker_ReportProgress(ByVal sender As Object, ByVal e As ProgressChangedEventArgs)
+    Private Sub worker_ProgressChanged(ByVal sender As Object, ByVal e As ProgressChangedEventArgs)
         Log("in worker_ProgressChanged")
         Select Case e.ProgressPercentage
             Case ReportProgressStage.UNSUPPORTED_CONTENT_TYPE
@@ -499,7 +497,7 @@ Public Class RetrievalManager
                 _frmPelbenor.Browser.DocumentText = s
                 ' DocumentText loads asynchronously. This pumps messages until the body exists and
                 ' has text, because the InvokeScript calls made later need the loaded page.
-                While CType(_frmPelbenor.Browser.Document.Body, Object) Is Nothing OrElse _frmPelbenor.Browser.Document.Body.OuterText = ""
+                While _frmPelbenor.Browser.Document.Body Is Nothing OrElse _frmPelbenor.Browser.Document.Body.OuterText = ""
                     System.Windows.Forms.Application.DoEvents()
                 End While
 
@@ -533,7 +531,7 @@ Public Class RetrievalManager
                 _frmPelbenor.WaitPicture.Visible = False
         End Select
 
-        If ((displayParams.Definition <> "") And (displayParams.DefinitionId <> "PelbenorNotFound") And (displayParams.Definition <> "")) _
+        If ((displayParams.Definition <> "") And (displayParams.DefinitionId <> "PelbenorNotFound")) _
             Or _currentGUIMode = PelbenorGuiMode.FULL Then
 
             'In limited mode, if the mouse moved before FIRST result appeared, show nothing
@@ -546,7 +544,7 @@ Public Class RetrievalManager
                 Dim bFirstResult As Boolean = False
                 ' NEW_DEFINITION has already been painted above, so _showNewDefinition still saw
                 ' _bResultsShown as False for the first real result.
-                If ((displayParams.Definition <> "") And (displayParams.DefinitionId <> "PelbenorNotFound") And (displayParams.Definition <> "")) Then
+                If ((displayParams.Definition <> "") And (displayParams.DefinitionId <> "PelbenorNotFound")) Then
                     If Not _bResultsShown Then
                         bFirstResult = True
                     End If
@@ -624,11 +622,11 @@ Public Class RetrievalManager
 
         If definitionDisplayParams.Definition.Length > 0 Then
             _frmPelbenor.WaitPicture.Visible = False
-            While CType(_frmPelbenor.Browser.Document.Body, Object) Is Nothing
+            While _frmPelbenor.Browser.Document.Body Is Nothing
                 Application.DoEvents()
             End While
 
-            oParams(0) = New String(definitionDisplayParams.Definition)
+            oParams(0) = definitionDisplayParams.Definition
             oParams(1) = New String(definitionDisplayParams.DefinitionId)
             oParams(2) = definitionDisplayParams.DefinitionOrdinalNumber.ToString
             oParams(3) = GetResourceManager.GetString("lblMoreLink.Text")
@@ -650,7 +648,7 @@ Public Class RetrievalManager
             _frmPelbenor.Browser.Document.InvokeScript("saveRealHeight", oParams)
             ' The not-found block is hidden as soon as a real definition is added.
             If definitionDisplayParams.Definition.Length > 0 And Not definitionDisplayParams.Definition.Contains("PelbenorNotFound") Then
-                oParams(0) = New String("PelbenorNotFound")
+                oParams(0) = "PelbenorNotFound"
                 oParams(1) = False
                 _frmPelbenor.Browser.Document.InvokeScript("showDiv", oParams)
             End If
@@ -725,7 +723,7 @@ Public Class RetrievalManager
         ' DoWork.
         _worker = New BackgroundWorker
         AddHandler _worker.DoWork, AddressOf worker_DoWork
-        AddHandler _worker.ProgressChanged, AddressOf worker_ReportProgress
+        AddHandler _worker.ProgressChanged, AddressOf worker_ProgressChanged
         AddHandler _worker.RunWorkerCompleted, AddressOf worker_RunWorkerCompleted
         _worker.WorkerReportsProgress = True
         _worker.WorkerSupportsCancellation = True

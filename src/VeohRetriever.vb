@@ -50,7 +50,7 @@ Public Class VeohRetriever
         Dim responseStream As Stream
         Dim xmlReader As XmlTextReader
         Dim xpathDocumentResults As XPathDocument
-        Dim xpathNavigatorResults2 As XPathNavigator
+        Dim xpathNavigatorResults As XPathNavigator
         Dim resp As HttpWebResponse
         'ANL-33
         resp = PelbenorHTTPUtils.GetHTTPResponseObj(strRESTURl)
@@ -63,10 +63,10 @@ Public Class VeohRetriever
             xmlReader.Close()
             resp.Close()
         End Try
-        xpathNavigatorResults2 = xpathDocumentResults.CreateNavigator()
+        xpathNavigatorResults = xpathDocumentResults.CreateNavigator()
 
         ' Run the query
-        xmlResults = xpathNavigatorResults2.Select("/rsp/videoList/video")
+        xmlResults = xpathNavigatorResults.Select("/rsp/videoList/video")
 
         Dim enumerator As IEnumerator = Utils.LocaleMap.GetEnumerator()
         Dim def As String

@@ -52,7 +52,7 @@ Public Class VimeoRetriever
         Dim responseStream As Stream
         Dim xmlReader As XmlTextReader
         Dim xpathDocumentResults As XPathDocument
-        Dim xpathNavigatorResults2 As XPathNavigator
+        Dim xpathNavigatorResults As XPathNavigator
         Dim resp As HttpWebResponse
 
         resp = PelbenorHTTPUtils.GetHTTPResponseObj(strRESTURl)
@@ -65,10 +65,10 @@ Public Class VimeoRetriever
             xmlReader.Close()
             resp.Close()
         End Try
-        xpathNavigatorResults2 = xpathDocumentResults.CreateNavigator()
+        xpathNavigatorResults = xpathDocumentResults.CreateNavigator()
 
         ' Run the query
-        xmlResults = xpathNavigatorResults2.Select("/rsp/videos/video")
+        xmlResults = xpathNavigatorResults.Select("/rsp/videos/video")
 
         Dim enumerator As IEnumerator = Utils.LocaleMap.GetEnumerator()
         Dim def As String
@@ -122,8 +122,7 @@ Public Class VimeoRetriever
         Next i
         myCryptedString = myResultString.ToString()
 
-        Dim RESTURL As String = "http://vimeo.com/api/rest?api_key=" & VIMEO_API_KEY & "&method=vimeo.videos.search&query=" & Uri.EscapeDataString(term) & "&per_page=5" & "&api_sig=" & myCryptedString
-        Return RESTURL
+        Return "http://vimeo.com/api/rest?api_key=" & VIMEO_API_KEY & "&method=vimeo.videos.search&query=" & Uri.EscapeDataString(term) & "&per_page=5" & "&api_sig=" & myCryptedString
 
     End Function
 #End Region 'Public interface

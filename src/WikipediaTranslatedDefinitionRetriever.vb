@@ -38,7 +38,7 @@ Public MustInherit Class WikimediaTranslatedDefinitionRetriever
     Public Overrides Function GetDefinitions(ByVal params As GetDefinitionParams) As Collection
         Dim allResults As New Collection
         Dim definitions As Dictionary(Of Locale, String)
-        Dim definitionToProcessLater As String
+        Dim parsedDefinition As String
         Dim wikiTextDefinitionSource As String
         Dim remoteSearchTerm As String
         Dim evtEvents As Collection
@@ -127,11 +127,11 @@ Public MustInherit Class WikimediaTranslatedDefinitionRetriever
                 'Check if we are delayed
                 _continueOrWait(params.workerID, _getDefinitionId(_sourceLocale))
 
-                definitionToProcessLater = WikimediaUtils.ParseWikiMediaDefinition(wikiTextDefinitionSource, remoteSearchTerm, allResults, _sourceLocale, _wikiProject)
+                parsedDefinition = WikimediaUtils.ParseWikiMediaDefinition(wikiTextDefinitionSource, remoteSearchTerm, allResults, _sourceLocale, _wikiProject)
 
                 'Check if we have a definition to decorate and send back
-                If definitionToProcessLater <> "" Then
-                    decoratedDefinition = _decorateDefinition(params.term, definitionToProcessLater, _sourceLocale, _sourceLocale, "")
+                If parsedDefinition <> "" Then
+                    decoratedDefinition = _decorateDefinition(params.term, parsedDefinition, _sourceLocale, _sourceLocale, "")
                 End If
 
                 _continueOrWait(params.workerID, _getDefinitionId(_sourceLocale))
@@ -217,11 +217,11 @@ Public MustInherit Class WikimediaTranslatedDefinitionRetriever
             'Check if we are delayed
             _continueOrWait(params.workerID, _getDefinitionId(_sourceLocale, params.targetLocale))
 
-            Dim definitionToProcessLater As String = WikimediaUtils.ParseWikiMediaDefinition(wikiTextDefinitionSource, params.translatedTerm, results, params.targetLocale, _wikiProject)
+            Dim parsedDefinition As String = WikimediaUtils.ParseWikiMediaDefinition(wikiTextDefinitionSource, params.translatedTerm, results, params.targetLocale, _wikiProject)
 
             'Check if we have a definition to decorate and send back
-            If definitionToProcessLater <> "" Then
-                definition = _decorateDefinition(params.term, definitionToProcessLater, _sourceLocale, params.targetLocale, params.translatedTerm)
+            If parsedDefinition <> "" Then
+                definition = _decorateDefinition(params.term, parsedDefinition, _sourceLocale, params.targetLocale, params.translatedTerm)
             End If
 
             Utils.Log("In _retrieveTranslatedDefinition: _callback for " & params.targetLocale.Language & " - " & params.translatedTerm)
@@ -300,13 +300,9 @@ Public MustInherit Class WikimediaTranslatedDefinitionRetriever
 
     Protected Overrides Function _getDefinitionHeader(ByVal sourceLocale As Locale, ByVal targetLocale As Locale, ByVal term As String, ByVal divId As String) As String
         Dim classAttr As RetrieverClassAttribute = CType(Attribute.GetCustomAttribute(Me.GetType, GetType(RetrieverClassAttribute)), RetrieverClassAttribute)
-        Dim hdr As String
-
         ' Requires a RetrieverClassAttribute on the concrete type, otherwise classAttr is
         ' Nothing. The image path is WebRootPath/img/<ImageName>.gif.
-        hdr = "<img style='margin:2' src='" & Utils.WebRootPath & "/img/" & classAttr.ImageName & ".gif'>&nbsp;" & classAttr.DisplayName & " " & FlagHTMLByLocale(targetLocale, False)
-
-        Return hdr
+        Return "<img style='margin:2' src='" & Utils.WebRootPath & "/img/" & classAttr.ImageName & ".gif'>&nbsp;" & classAttr.DisplayName & " " & FlagHTMLByLocale(targetLocale, False)
     End Function
 
     Protected Overrides Function _getDefinitionFooter(ByVal sourceLocale As Locale, ByVal targetLocale As Locale, ByVal divId As String) As String
@@ -349,9 +345,9 @@ lb_ReTry:
 
             Utils.Log("in Wikipedia.GetDefinitions, term = " & params.term)
 
-            Dim sSpecialExportReq As String
+            Dim sSpecialExportXml As String
 
-            sSpecialExportReq = WikimediaUtils.GetSpecialExportArticle(_targetLocale, params.term, WikimediaProjectsEnum.Wikipedia)
+            sSpecialExportXml = WikimediaUtils.GetSpecialExportArticle(_targetLocale, params.term, WikimediaProjectsEnum.Wikipedia)
 
             'Parse the response with XPath to get the original xml text, not forgetting
             'to first deal with the namespace
@@ -361,7 +357,7 @@ lb_ReTry:
 
             ' XmlNodeType.Document makes the string be parsed as XML content, not treated as a
             ' URL.
-            Dim docReader As New Xml.XmlTextReader(sSpecialExportReq, Xml.XmlNodeType.Document, ctx)
+            Dim docReader As New Xml.XmlTextReader(sSpecialExportXml, Xml.XmlNodeType.Document, ctx)
             ' No resolver, so no external DTD or entity is fetched while parsing.
             docReader.XmlResolver = Nothing
             Dim doc As New XPath.XPathDocument(docReader)
@@ -443,13 +439,12 @@ lb_ReTry:
         singleParagraphs = result.Split(CChar(vbCr))
         result = "<div class='definition'>"
         result &= FlagHTMLByLocale(_targetLocale, True) & "Wikipedia in " & _targetLocale.LanguageInNative & "<br/>"
-        result &= ""
         For index As Integer = 0 To singleParagraphs.Length - 1
             result &= singleParagraphs(index) & vbCrLf
             iCounter += 1
 
             'Break if we are getting too many lines
-            If iCounter > 25 Then
+            If iCounter > _maxLines Then
                 result &= "<p class='footnote'><a href='http://" & _targetLocale.LanguageCode & ".wikipedia.org/wiki/" & WebUtility.HtmlEncode(FormatWikiTerm(term)) & "'>Click to read the full article</a>"
                 Exit For
             End If
