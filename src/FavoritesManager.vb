@@ -18,7 +18,7 @@ Public Class FavoritesManager
             ' Compares DefinitionID and RetrieverID only, case-sensitively, and ignores
             ' Position. List.Contains and List.Remove therefore find an entry by its ids
             ' alone.
-            Return (Me._definitionID = other.DefinitionID) And (Me._retrieverID = other.RetrieverID)
+            Return (Me.DefinitionID = other.DefinitionID) And (Me.RetrieverID = other.RetrieverID)
         End Function
 
 

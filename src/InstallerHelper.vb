@@ -25,7 +25,7 @@ Public Class InstallerHelper
     ''' </summary>
     Public Shared ReadOnly Property ChannelID() As Int32
         Get
-            Return CInt(10)
+            Return 10
 
         End Get
     End Property
@@ -84,9 +84,9 @@ Public Class InstallerHelper
 
         ' EventDescription is "<guid>:<channel>", for example "...:10". The request is started
         ' without waiting for a response.
-        Dim sFullWebURL As String = BaseWebURL + "handlers/RegisterEvent.ashx?EventID=" + CInt(ServerCommunicator.EnumPelbenorEvents.StartInstall).ToString() + "&EventDescription=" & _getInstallationGUID() & ":" & CInt(ChannelID)
-        Dim req5 As System.Net.HttpWebRequest = System.Net.HttpWebRequest.Create(sFullWebURL)
-        req5.BeginGetResponse(AddressOf _closeResponse, req5)
+        Dim sFullWebURL As String = BaseWebURL + "handlers/RegisterEvent.ashx?EventID=" + CInt(ServerCommunicator.EnumPelbenorEvents.StartInstall).ToString() + "&EventDescription=" & _getInstallationGUID() & ":" & ChannelID
+        Dim request As System.Net.HttpWebRequest = System.Net.HttpWebRequest.Create(sFullWebURL)
+        request.BeginGetResponse(AddressOf _closeResponse, request)
     End Sub
 
     ' Closes an answer nobody reads: an open one holds one of the two connections a server gets.
@@ -105,10 +105,10 @@ Public Class InstallerHelper
         sRegisterUser &= "&OSVersion=" & System.Web.HttpUtility.UrlEncode(Environment.OSVersion.VersionString)
 
         Dim sFullWebURL As String = BaseWebURL + "handlers/RegisterUser.ashx?InstallationID=" & _getInstallationGUID() & "&" & sRegisterUser
-        Dim req5 As System.Net.HttpWebRequest = System.Net.HttpWebRequest.Create(sFullWebURL)
+        Dim request As System.Net.HttpWebRequest = System.Net.HttpWebRequest.Create(sFullWebURL)
         Utils.Log("RegisterUserURL: " & sFullWebURL)
         Try
-            req5.BeginGetResponse(AddressOf _closeResponse, req5)
+            request.BeginGetResponse(AddressOf _closeResponse, request)
             ' Gives the asynchronous request a second before setup continues. Errors are
             ' swallowed, so a failed registration does not abort the install.
             System.Threading.Thread.Sleep(1000)
@@ -148,8 +148,8 @@ Public Class InstallerHelper
 
     Private Sub _reportUninstall()
         Dim sFullWebURL As String = BaseWebURL + "handlers/RegisterEvent.ashx?InstallationID=" & _getInstallationGUID() & "&EventID= " & ServerCommunicator.EnumPelbenorEvents.Uninstalled
-        Dim req5 As System.Net.HttpWebRequest = System.Net.HttpWebRequest.Create(sFullWebURL)
-        req5.BeginGetResponse(Nothing, "")
+        Dim request As System.Net.HttpWebRequest = System.Net.HttpWebRequest.Create(sFullWebURL)
+        request.BeginGetResponse(Nothing, "")
     End Sub
     Private Sub InstallerHelper_Committed(ByVal sender As Object, ByVal e As System.Configuration.Install.InstallEventArgs) Handles Me.Committed
     End Sub
@@ -195,36 +195,36 @@ Public Class InstallerHelper
         Dim sExeName As String = System.Environment.GetCommandLineArgs()(0)
         ' An executable named "setup_c07.exe" gives "07". With no match the stored value is "0".
         Dim reEXE As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(sExeName, "^.*?_c([0-9]{2}).*$")
-        Dim iCampaignId As String
+        Dim sCampaignId As String
         If (reEXE.Success) Then
-            iCampaignId = reEXE.Groups(1).ToString()
+            sCampaignId = reEXE.Groups(1).ToString()
         Else
-            iCampaignId = 0
+            sCampaignId = 0
         End If
-        _getPelbenorRegistry.CreateSubKey("Settings").SetValue("CampaignId", iCampaignId)
+        _getPelbenorRegistry.CreateSubKey("Settings").SetValue("CampaignId", sCampaignId)
     End Sub
 
     Private Sub _initializeActiveSources()
-        Dim tm As Type = GetType(RegisteredRetrieverClassesEnum)
+        Dim enumType As Type = GetType(RegisteredRetrieverClassesEnum)
         ' Visits every value of the enum.
-        Dim lungE() As System.Reflection.FieldInfo = tm.GetFields(System.Reflection.BindingFlags.Static Or System.Reflection.BindingFlags.Public)
-        Dim cECol As New Collection()
+        Dim enumFields() As System.Reflection.FieldInfo = enumType.GetFields(System.Reflection.BindingFlags.Static Or System.Reflection.BindingFlags.Public)
+        Dim activeSources As New Collection()
 
         Dim e As System.Reflection.FieldInfo
-        For Each e In lungE
+        For Each e In enumFields
 
-            Dim eE As RegisteredRetrieverClassesEnum = CType(e.GetValue(Nothing), RegisteredRetrieverClassesEnum)
+            Dim retrieverClass As RegisteredRetrieverClassesEnum = CType(e.GetValue(Nothing), RegisteredRetrieverClassesEnum)
             ' Each retriever is built for "en" only to read its attribute. Values that yield no
             ' retriever are skipped.
-            Dim dD As DefinitionRetrieverBase = RetrieverFactory.Instance().CreateRetriever(eE, "en")
-            If dD Is Nothing Then
+            Dim retriever As DefinitionRetrieverBase = RetrieverFactory.Instance().CreateRetriever(retrieverClass, "en")
+            If retriever Is Nothing Then
                 Continue For
             End If
-            Dim ra As RetrieverClassAttribute = CType(Attribute.GetCustomAttribute(dD.[GetType](), GetType(RetrieverClassAttribute)), RetrieverClassAttribute)
-            If ra.EnabledByDefault Then cECol.Add(ra)
+            Dim ra As RetrieverClassAttribute = CType(Attribute.GetCustomAttribute(retriever.[GetType](), GetType(RetrieverClassAttribute)), RetrieverClassAttribute)
+            If ra.EnabledByDefault Then activeSources.Add(ra)
 
         Next
-        Settings.Instance().ActiveSources = cECol
+        Settings.Instance().ActiveSources = activeSources
     End Sub
 
     Private Sub _initializeGUILanguage()

@@ -9,8 +9,7 @@ Public Class PelbenorTextUtils
         ' LEVEL is pushed on each open and popped on each close, and (?(LEVEL)(?!)) fails unless
         ' they balance. With "\(" and "\)", "(a(b)c)" gives group 1 "a(b)c".
         Return _
-            New String(CType( _
-                 "(?xs)" & OpenDelimiter & "(" & StartingToken & "((?> " + OpenDelimiter + "  (?<LEVEL>)      |    " + CloseDelimiter + " (?<-LEVEL>)      |     (?! " + OpenDelimiter + " | " + CloseDelimiter + " ) . )+                     (?(LEVEL)(?!))         ))" & CloseDelimiter, Char()))
+                 "(?xs)" & OpenDelimiter & "(" & StartingToken & "((?> " + OpenDelimiter + "  (?<LEVEL>)      |    " + CloseDelimiter + " (?<-LEVEL>)      |     (?! " + OpenDelimiter + " | " + CloseDelimiter + " ) . )+                     (?(LEVEL)(?!))         ))" & CloseDelimiter
     End Function
 
     Public Shared Function BuildPelbenorLink(ByVal displayedTerm As String, ByVal linkedTerm As String)
@@ -29,7 +28,7 @@ Public Class PelbenorTextUtils
         linkedTerm = linkedTerm.Replace("'", "&apos;")
 
         Dim encodedString As String
-        encodedString = PelbenorTextUtils._pelbenorEncodeString(linkedTerm)
+        encodedString = PelbenorTextUtils.PelbenorEncodeString(linkedTerm)
 
         Dim displayedHtml As String
         displayedHtml = System.Net.WebUtility.HtmlEncode(displayedTerm)
@@ -89,8 +88,8 @@ Public Class PelbenorTextUtils
     ''    important in Pelbenor because a lot of strings get passed around between queries.
     '' 2. No reserved symbols - we just use numbers and the "@" as a delimiter.
 
-    Public Shared Function _pelbenorEncodeString(ByVal s As String) As String
-        Return _pelbenorEncodeBytes(_stringAsUtf8Bytes(s))
+    Public Shared Function PelbenorEncodeString(ByVal s As String) As String
+        Return _pelbenorEncodeBytes(_stringAsUtf16Bytes(s))
     End Function
 
     Public Shared Function PelbenorDecodeString(ByVal sInput As String) As String
@@ -104,30 +103,30 @@ Public Class PelbenorTextUtils
             Return aData(0)
         End If
 
-        Dim aInts(aData.Length - 1) As Byte
+        Dim aBytes(aData.Length - 1) As Byte
         Dim i As Integer
         For i = 0 To aData.Length - 2
             ' The text is converted to Byte implicitly, so a non-numeric piece or one above 255
             ' throws.
             iByte = aData(i)
-            aInts(i) = iByte
+            aBytes(i) = iByte
         Next
 
         ''the last byte is never filled from the input, so it is normally zero
         Dim aAdjustedByteArray() As Byte
         ' The loop stops one short of the last slot, so this checks the slot left for the empty
         ' text after the final "@".
-        If aInts(aInts.Length - 1) = 0 Then
+        If aBytes(aBytes.Length - 1) = 0 Then
             '' if our last byte is zero then we've definitely got one unwanted byte
             '' because sInput ends with a delimiter and aData consists of chars + 1
             '' (ie the final char is "")
-            ReDim aAdjustedByteArray(aInts.Length - 2)
+            ReDim aAdjustedByteArray(aBytes.Length - 2)
         Else
-            ReDim aAdjustedByteArray(aInts.Length - 1)
+            ReDim aAdjustedByteArray(aBytes.Length - 1)
         End If
 
         For i = 0 To aAdjustedByteArray.Length - 1
-            aAdjustedByteArray(i) = aInts(i)
+            aAdjustedByteArray(i) = aBytes(i)
         Next
 
         Dim sReturn As String
@@ -147,9 +146,9 @@ Public Class PelbenorTextUtils
         Return returnString
     End Function
 
-    Private Shared Function _stringAsUtf8Bytes(ByVal strData As String) As Byte()
+    Private Shared Function _stringAsUtf16Bytes(ByVal strData As String) As Byte()
         Dim byData() As Byte
-        ' Despite the name, this gives UTF-16 little-endian bytes, two per char, so "A" becomes 65
+        ' This gives UTF-16 little-endian bytes, two per char, so "A" becomes 65
         ' and 0.
         byData = System.Text.Encoding.Unicode.GetBytes(strData)
         Return byData

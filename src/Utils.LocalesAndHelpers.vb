@@ -53,10 +53,10 @@ Partial Public Class Utils
         End Sub
 
         Private _WikiKeywords As StructWikipediaKeywords
-        Public Sub SetWikiKeywords(ByRef v As StructWikipediaKeywords)
+        Public Sub SetWikiKeywords(ByRef keywords As StructWikipediaKeywords)
             ' Assigning a structure copies it, so later changes to the caller's variable do not
             ' reach this locale even though it is passed ByRef.
-            _WikiKeywords = v
+            _WikiKeywords = keywords
         End Sub
         Public ReadOnly Property WikiKeywords() As StructWikipediaKeywords
             Get
@@ -364,18 +364,17 @@ Partial Public Class Utils
 #End Region
 
     Public Shared Sub HandlePelbenorProtocol(ByVal commandLine As String)
-        Dim url As String = commandLine.Substring("pelbenor://".Length)
-        url = url.Substring(0, url.Length)
+        Dim term As String = commandLine.Substring("pelbenor://".Length)
         ' Only one trailing slash is removed. "Albert_Einstein/" becomes "Albert Einstein" after
         ' this step and the underscore step below.
-        If url.EndsWith("/") Then
-            url = url.Substring(0, url.Length - 1)
+        If term.EndsWith("/") Then
+            term = term.Substring(0, term.Length - 1)
         End If
-        url = PelbenorTextUtils.PelbenorDecodeString(url)
+        term = PelbenorTextUtils.PelbenorDecodeString(term)
         ' This runs after decoding, so every underscore left in the title becomes a space.
-        url = url.Replace("_", " ")
-        url = url.Replace("&apos;", "'")
-        RetrievalManager.Instance().RetrieveAndDisplay(url)
+        term = term.Replace("_", " ")
+        term = term.Replace("&apos;", "'")
+        RetrievalManager.Instance().RetrieveAndDisplay(term)
     End Sub
     Public Shared Sub HandlePelbenorCmdProtocol(ByVal commandLine As String)
         _handlePelbenorProtocolCommand(commandLine.Substring("pelbenorcmd://".Length, commandLine.Length - "pelbenorcmd://".Length - 1))
@@ -442,13 +441,13 @@ Partial Public Class Utils
     End Sub
 
     Public Shared Function GetDPICoefficient() As Double
-        Dim dWidth As Integer
+        Dim dpiX As Integer
         Dim hDC As IntPtr = GetDC(New HandleRef)
-        dWidth = GetDeviceCaps(hDC, 88)
+        dpiX = GetDeviceCaps(hDC, 88)
         Dim success As Integer = ReleaseDC(IntPtr.Zero, hDC)
         ' 96 is the baseline Windows DPI. A reading of 120 gives 1.25 and 144 gives 1.5. The "/"
         ' operator yields a Double even though both operands are integers.
-        Return dWidth / 96
+        Return dpiX / 96
     End Function
 
 

@@ -106,7 +106,7 @@ ByVal min As Int32, ByVal max As Int32) As Boolean
   Public Shared ReadOnly Property GetResourceManager() As Resources.ResourceManager
     Get
       If _resourceManager Is Nothing Then
-        _resourceManager = New Resources.ResourceManager("PelbeNor.ResourcesForm", Reflection.Assembly.GetExecutingAssembly())
+        _resourceManager = New Resources.ResourceManager("Pelbenor.ResourcesForm", Reflection.Assembly.GetExecutingAssembly())
       End If
       Return _resourceManager
     End Get

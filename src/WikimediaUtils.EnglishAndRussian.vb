@@ -139,7 +139,7 @@ Partial Public Class WikimediaUtils
     End Function
 
     Private Shared Function englishParser(ByVal text As String, ByVal term As String, ByVal targetLocale As Utils.Locale, ByVal project As WikimediaProjectsEnum) As String
-        Dim p_englishText As String = text
+        Dim englishText As String = text
 
         '<------------------------>
         '   Wikionary to Pelbenor
@@ -148,7 +148,7 @@ Partial Public Class WikimediaUtils
         If project = WikimediaProjectsEnum.Wiktionary Then
             ' Only Wiktionary articles lose the bold language header. The match is case-sensitive,
             ' so a differently cased header stays.
-            p_englishText = Regex.Replace(p_englishText, "<b>English</b>", "")
+            englishText = Regex.Replace(englishText, "<b>English</b>", "")
         End If
 
         '<---->
@@ -158,15 +158,15 @@ Partial Public Class WikimediaUtils
         Dim _termTemplateEvaluatorD As System.Text.RegularExpressions.MatchEvaluator = New System.Text.RegularExpressions.MatchEvaluator(AddressOf _termTemplateEvaluator)
         ' The lazy group ends at the first closing braces. The term template's contents therefore
         ' reach the evaluator only up to the first }} inside it.
-        p_englishText = Regex.Replace(p_englishText, "{{term\|(.*?)}}", _termTemplateEvaluatorD)
-        Return p_englishText
+        englishText = Regex.Replace(englishText, "{{term\|(.*?)}}", _termTemplateEvaluatorD)
+        Return englishText
     End Function
 
     Private Shared Function russianParser(ByVal text As String, ByVal term As String, ByVal targetLocale As Utils.Locale, ByVal project As WikimediaProjectsEnum) As String
 
-        Dim p_rusersText As String = text
+        Dim russianText As String = text
 
-        p_rusersText = Regex.Replace(p_rusersText, "\[\[категория:(.*?)/(.*?)\]\]/", "$1/$2", RegexOptions.IgnoreCase Or RegexOptions.Compiled)
+        russianText = Regex.Replace(russianText, "\[\[категория:(.*?)/(.*?)\]\]/", "$1/$2", RegexOptions.IgnoreCase Or RegexOptions.Compiled)
 
         '<-------------------------->
         '   Custom templates
@@ -176,7 +176,7 @@ Partial Public Class WikimediaUtils
         'выдел
         '<---->
 
-        p_rusersText = Regex.Replace(p_rusersText, "{{выдел\|(.*?)}}", "<em>$1</em>", RegexOptions.Compiled)
+        russianText = Regex.Replace(russianText, "{{выдел\|(.*?)}}", "<em>$1</em>", RegexOptions.Compiled)
 
         '<------------------------>
         '   Common shortenings
@@ -185,14 +185,14 @@ Partial Public Class WikimediaUtils
         'IMPORTANT!!! Usually the ordering is not important in Regx, but for shortenings is very important.
         ' sh:п. должно быть после sh:пр., чтобы не затирать сокращение прилагательного
 
-        p_rusersText = _replaceRussianShortenings(p_rusersText)
+        russianText = _replaceRussianShortenings(russianText)
 
         'remove everything before first {{этимология. This content is always translated from foreign language wikpedia and is spam for our project
-        p_rusersText = Regex.Replace(p_rusersText, "^.*?{{этимология(:.*?)?\|(.*?)}}", "", RegexOptions.Multiline)
+        russianText = Regex.Replace(russianText, "^.*?{{этимология(:.*?)?\|(.*?)}}", "", RegexOptions.Multiline)
 
 
         '{{-}}
-        p_rusersText = Regex.Replace(p_rusersText, "{{-}}", " - ", RegexOptions.IgnoreCase Or RegexOptions.Compiled)
+        russianText = Regex.Replace(russianText, "{{-}}", " - ", RegexOptions.IgnoreCase Or RegexOptions.Compiled)
 
 
         '{{заголовок|en} needed by other parsers
@@ -200,7 +200,7 @@ Partial Public Class WikimediaUtils
         System.Text.RegularExpressions.MatchEvaluator(AddressOf _langEvaluatorBoldWithFlag)
         ' Only a lowercase code of 2 to 10 letters or hyphens is captured, and the rest of the
         ' template is dropped. For example, {{заголовок|en|…}} passes "en" to the evaluator.
-        p_rusersText = Regex.Replace(p_rusersText, "{{заголовок\|([a-z\-]{2,10}).*?}}", _langEvaluatorBoldWithFlagD, RegexOptions.Compiled)
+        russianText = Regex.Replace(russianText, "{{заголовок\|([a-z\-]{2,10}).*?}}", _langEvaluatorBoldWithFlagD, RegexOptions.Compiled)
 
 
         '<----------------------------->
@@ -212,14 +212,14 @@ Partial Public Class WikimediaUtils
         ' Singleline lets the dot cross line breaks, so a translation block written over several
         ' lines is handled as one match. The lookahead requires another pipe after the captured
         ' name.
-        p_rusersText = Regex.Replace(p_rusersText, PelbenorTextUtils.BuildRecursiveMatchingRegex("{{", "}}", "перев-блок\|(.*?)(?=\|)"), _translationTableTemplateEvaluatorD, RegexOptions.Singleline)
+        russianText = Regex.Replace(russianText, PelbenorTextUtils.BuildRecursiveMatchingRegex("{{", "}}", "перев-блок\|(.*?)(?=\|)"), _translationTableTemplateEvaluatorD, RegexOptions.Singleline)
 
 
         '<--------------------------------->
         '   Remove Wiki Category Links
         '<--------------------------------->
 
-        p_rusersText = Regex.Replace(p_rusersText, "{{(?:(?:викисловарь)|(?:интервики)|(?:нет интервики)|(?:сирота)|(?:викифицировать)|(?:стиль)" & _
+        russianText = Regex.Replace(russianText, "{{(?:(?:викисловарь)|(?:интервики)|(?:нет интервики)|(?:сирота)|(?:викифицировать)|(?:стиль)" & _
         "|(?:нет источников)|(?:примечания)|(?:портал)|(?:значения)|(?:уточнить))}}", "", RegexOptions.IgnoreCase Or RegexOptions.Compiled)
 
 
@@ -227,10 +227,10 @@ Partial Public Class WikimediaUtils
         '   Definitions samples
         '<------------------------>
 
-        p_rusersText = Regex.Replace(p_rusersText, "{{пример\|([^}|]+)(\|)?([^}]*?)}}", "<i>• $1 </i><cite>$3</cite>", RegexOptions.Compiled)
+        russianText = Regex.Replace(russianText, "{{пример\|([^}|]+)(\|)?([^}]*?)}}", "<i>• $1 </i><cite>$3</cite>", RegexOptions.Compiled)
 
         ' This cleanup marker carries no content and is removed outright.
-        p_rusersText = Regex.Replace(p_rusersText, "{{чистить}}", "", RegexOptions.IgnoreCase Or RegexOptions.Compiled)
+        russianText = Regex.Replace(russianText, "{{чистить}}", "", RegexOptions.IgnoreCase Or RegexOptions.Compiled)
 
 
         '<------------------------>
@@ -238,14 +238,14 @@ Partial Public Class WikimediaUtils
         '<------------------------>
 
         '{{помета|XXX}}
-        p_rusersText = Regex.Replace(p_rusersText, "{{помета\|(.*?)}}", "<i>$1</i>", RegexOptions.IgnoreCase)
+        russianText = Regex.Replace(russianText, "{{помета\|(.*?)}}", "<i>$1</i>", RegexOptions.IgnoreCase)
 
 
         '{{СС|date format}}
         Dim _oldStyleDateTemplateD As System.Text.RegularExpressions.MatchEvaluator = New System.Text.RegularExpressions.MatchEvaluator(AddressOf _oldStyleDateTemplateEvaluator)
         ' Each {{СС|…}} match is handed whole to the evaluator. The lazy group ends at the first
         ' closing braces.
-        p_rusersText = Regex.Replace(p_rusersText, "{{СС\|(.*?)}}", _oldStyleDateTemplateD, RegexOptions.Compiled)
+        russianText = Regex.Replace(russianText, "{{СС\|(.*?)}}", _oldStyleDateTemplateD, RegexOptions.Compiled)
 
 
         '<----------------------------------------------->
@@ -266,12 +266,12 @@ Partial Public Class WikimediaUtils
         ' This runs before the simple цитата replacement below, so that replacement only receives
         ' цитата templates the evaluator did not already turn into italics. Multiline
         ' changes only how ^ and $ behave, not whether the dot crosses line breaks.
-        p_rusersText = Regex.Replace(p_rusersText, PelbenorTextUtils.BuildRecursiveMatchingRegex("{{", "}}", "цитата\|"), _citationEvaluatorD, RegexOptions.Multiline Or RegexOptions.Compiled)
+        russianText = Regex.Replace(russianText, PelbenorTextUtils.BuildRecursiveMatchingRegex("{{", "}}", "цитата\|"), _citationEvaluatorD, RegexOptions.Multiline Or RegexOptions.Compiled)
 
         '{{цитата|date, author name, remark, link}}
-        p_rusersText = Regex.Replace(p_rusersText, "{{цитата\|(.*?)}}", "<i>«$1»</i>", RegexOptions.Compiled)
+        russianText = Regex.Replace(russianText, "{{цитата\|(.*?)}}", "<i>«$1»</i>", RegexOptions.Compiled)
 
-        Return p_rusersText
+        Return russianText
     End Function
 
 #End Region

@@ -173,36 +173,34 @@ Partial Public Class WikimediaUtils
             Dim doc As Xml.XPath.XPathDocument
             Dim iRedir As Integer = 0
             Dim nav As Xml.XPath.XPathNavigator
-            Dim xtr As Xml.XmlReader
-            Dim terms As String
+            Dim sExportURL As String
             Dim res As System.Net.HttpWebResponse
-            Dim str As System.IO.Stream
+            Dim responseStream As System.IO.Stream
 
             Dim strOutput As String = ""
             Dim iter As Xml.XPath.XPathNodeIterator
             Do
                 ' Spaces become underscores as in wiki titles.
-                terms = "http://" + sourceLocale.LanguageCode + "." + _getProjectBaseURL(Project) + "/wiki/Special:Export/" + term.Trim().Replace("%", "%25").Replace(" ", "_").Replace("'", "%27").Replace("?", "%3F").Replace("&", "%26").Replace("#", "%23")
-                res = PelbenorHTTPUtils.GetHTTPResponseObj(terms)
-                str = res.GetResponseStream()
-                Dim textReader As New Xml.XmlTextReader(str)
+                sExportURL = "http://" + sourceLocale.LanguageCode + "." + _getProjectBaseURL(Project) + "/wiki/Special:Export/" + term.Trim().Replace("%", "%25").Replace(" ", "_").Replace("'", "%27").Replace("?", "%3F").Replace("&", "%26").Replace("#", "%23")
+                res = PelbenorHTTPUtils.GetHTTPResponseObj(sExportURL)
+                responseStream = res.GetResponseStream()
+                Dim textReader As New Xml.XmlTextReader(responseStream)
                 ' No external resources are resolved and any DTD is ignored.
                 textReader.XmlResolver = Nothing
                 textReader.DtdProcessing = Xml.DtdProcessing.Ignore
-                xtr = textReader
                 ' XPathDocument reads the whole stream, so the reader and response can close
                 ' before navigating.
                 Try
-                    doc = New Xml.XPath.XPathDocument(xtr)
+                    doc = New Xml.XPath.XPathDocument(textReader)
                 Finally
-                    xtr.Close()
+                    textReader.Close()
                     res.Close()
                 End Try
                 nav = doc.CreateNavigator()
 
                 iter = nav.SelectDescendants("text", WikiMediaNS, False)
                 If iter.MoveNext() Then
-                    Utils.Log("Got result from " + terms + ": " + iter.Current.InnerXml)
+                    Utils.Log("Got result from " + sExportURL + ": " + iter.Current.InnerXml)
                     If iter.Current.InnerXml.ToUpper().StartsWith("#REDIRECT") Then
                         term = System.Text.RegularExpressions.Regex.Replace(iter.Current.InnerXml, "(?i:#REDIRECT)\s*\[\[([^\]]*)\]\].*", "$1", System.Text.RegularExpressions.RegexOptions.Singleline).Trim()
                         iRedir += 1
