@@ -2,13 +2,13 @@ Imports System.Net
 Imports Microsoft.Win32
 
 Public Class SettingsTests
-    Private Function SourceCodes(ByVal s As Settings) As List(Of String)
-        Dim codes As New List(Of String)
+    Private Function SourceNames(ByVal s As Settings) As List(Of String)
+        Dim names As New List(Of String)
         For Each attr As RetrieverClassAttribute In s.ActiveSources
-            codes.Add(attr.RegisteredClass.ToString())
+            names.Add(attr.RegisteredClass.ToString())
         Next
-        codes.Sort()
-        Return codes
+        names.Sort()
+        Return names
     End Function
 
     <Fact>
@@ -30,7 +30,7 @@ Public Class SettingsTests
         Assert.NotSame(s, loaded)
         Assert.Equal({"fr", "de"}, loaded.TargetLocales.ConvertAll(Function(l) l.LanguageCode))
         Assert.Same(Utils.LocaleFromLanguageCode("fr"), loaded.TargetLocales(0))
-        Assert.Equal({"Vimeo"}, SourceCodes(loaded))
+        Assert.Equal({"Vimeo"}, SourceNames(loaded))
         Assert.Equal(Keys.ShiftKey, loaded.CaptureHotKey)
         Assert.Equal("es", loaded.GUICulture.Name)
     End Sub
@@ -38,14 +38,14 @@ Public Class SettingsTests
     <Fact>
     Public Sub ActiveSourcesComeFromStorageOrFromTheDefaults()
         FreshRegistry()
-        Dim defaults As List(Of String) = SourceCodes(Settings.Instance)
+        Dim defaults As List(Of String) = SourceNames(Settings.Instance)
         Assert.Contains("Wikipedia", defaults)
         Assert.Contains("Youtube", defaults)
         Assert.DoesNotContain("Vimeo", defaults)
 
         Utils.GetPelbenorRegistry().CreateSubKey("Settings").SetValue("ActiveSources", "2,12,")
         ResetSingleton(GetType(Settings))
-        Assert.Equal({"Veoh", "Wikiquote"}, SourceCodes(Settings.Instance))
+        Assert.Equal({"Veoh", "Wikiquote"}, SourceNames(Settings.Instance))
     End Sub
 
     <Fact>
