@@ -4,7 +4,6 @@ Imports System.Configuration.Install
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
-Imports System.Reflection
 Imports Microsoft.Win32
 
 ''' <summary>
@@ -92,7 +91,7 @@ Public Class ServerAndInstallerTests
         Using p As New LoopbackProxy(Function(u) "OK")
             Dim sc As ServerCommunicator = ServerCommunicator.Instance()
             sc.ReportEvent(ServerCommunicator.EnumPelbenorEvents.NotFound, "a b&c")
-            CallPrivate(sc, "RegisterSearch", "apple pie", EnumRetrieverContentTypes.Video, [Enum].ToObject(GetType(Settings).Assembly.GetType("Pelbenor.TermInputWay"), 11))
+            sc.RegisterSearch("apple pie", EnumRetrieverContentTypes.Video, TermInputWay.Typed)
             sc.RegisterTargetLocales("en,fr,")
             Dim got As Dictionary(Of String, NameValueCollection) = p.NextRequests(3)
             Assert.NotEqual("", _guid())
@@ -112,7 +111,7 @@ Public Class ServerAndInstallerTests
         Dim form As MainForm = Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(MainForm))
         GC.SuppressFinalize(form)
         Dim timer As New Windows.Forms.Timer()
-        GetType(MainForm).GetProperty("UpgradeCheckTimer", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(form, timer)
+        form.UpgradeCheckTimer = timer
         Dim answered As New Threading.ManualResetEvent(False)
         Dim result As IAsyncResult = Nothing
         ServerCommunicator.Instance().GetUpgradeURLAsync(Sub(r)
@@ -133,8 +132,14 @@ Public Class ServerAndInstallerTests
         Settings.Instance()
         Dim sSetup As String = "http://www.zenvera.example/download/PelbenorSetup.msi"
         Dim sAnswer As String = ""
-        ' The setup download gets a 404, so the balloon (which needs the tray) is not shown.
-        Using p As New LoopbackProxy(Function(u) If(u.Contains("GetUpgradeURL"), sAnswer, Nothing))
+        Dim setupHeld As New Threading.ManualResetEvent(False)
+        ' The setup download gets a 404, so the balloon (which needs the tray) is not shown. Its
+        ' answer waits until the timer is looked at, as the failed download starts the timer again.
+        Using p As New LoopbackProxy(Function(u)
+                                         If u.Contains("GetUpgradeURL") Then Return sAnswer
+                                         setupHeld.WaitOne(15000)
+                                         Return Nothing
+                                     End Function)
             Dim timer As Windows.Forms.Timer = _checkUpgrade(p)
             Assert.True(timer.Enabled)
             Assert.Equal(3600000, timer.Interval)
@@ -142,8 +147,9 @@ Public Class ServerAndInstallerTests
 
             sAnswer = sSetup
             timer = _checkUpgrade(p)
-            Assert.Equal(sSetup, p.NextRequest().ToString())
             Assert.False(timer.Enabled)
+            setupHeld.Set()
+            Assert.Equal(sSetup, p.NextRequest().ToString())
             ' The answers were closed: the two connections a server gets are free for reports.
             ServerCommunicator.Instance().ReportEvent(ServerCommunicator.EnumPelbenorEvents.NotFound, "after")
             Assert.Equal("after", p.NextRequests(1)("/handlers/RegisterEvent.ashx")("EventDescription"))
